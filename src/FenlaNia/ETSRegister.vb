@@ -10,7 +10,6 @@ Imports SurfaceTools
 Namespace FenlaNia
 <ClassInterface(ClassInterfaceType.None), _
 Guid("6fee51ea-7df2-432f-b16b-279de30440c7"), _
-ComClass(ETSRegister.ClassId, ETSRegister.InterfaceId, ETSRegister.EventsId), _
 ProgId("FenlaNia.ETSRegister")> _
 Public NotInheritable Class ETSRegister
     Inherits BaseCommand

@@ -7,8 +7,7 @@ Imports ESRI.ArcGIS.Framework
 Imports SurfaceTools
 
 Namespace FenlaNia
-<ComClass(ETSRequest.ClassId, ETSRequest.InterfaceId, ETSRequest.EventsId), _
-ProgId("FenlaNia.ETSRequest"), _
+<ProgId("FenlaNia.ETSRequest"), _
 ClassInterface(ClassInterfaceType.None), _
 Guid("8ffeaf71-72c8-4fa3-88c3-6745f661fee7")> _
 Public NotInheritable Class ETSRequest

@@ -14,7 +14,6 @@ Namespace FenlaNia
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None), _
 Guid("e88961e9-42d5-4931-b11a-958b375a5902"), _
-ComClass("e88961e9-42d5-4931-b11a-958b375a5902", "2b1c14df-0163-49b9-9d5d-9dd1d4529a46", "cb429a14-e775-44a8-85bf-9e45ac8a91f5"), _
 ProgId("FenlaNia.ETSSettings")> _
 Public NotInheritable Class ETSSettings
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

@@ -17,7 +17,6 @@ Imports System.Windows.Forms
 Imports SurfaceTools
 
 Namespace FenlaNia
-<ComClass(ETS_DrawVisTarget.ClassId, ETS_DrawVisTarget.InterfaceId, ETS_DrawVisTarget.EventsId)> _
 <Guid("F4687366-C8CD-4a0c-A8C5-20ABC2F8F2F9"), _
 ClassInterface(ClassInterfaceType.None), _
 ProgId("FenlaNia.ETS_DrawVisTarget")> _

@@ -7,7 +7,6 @@ Namespace FenlaNia
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None), _
 Guid("fed437a1-27fd-4249-9591-220da72a719c"), _
-ComClass("fed437a1-27fd-4249-9591-220da72a719c", "ca5faad5-cad2-45d5-b320-70d8efed6e30", "dbf13d04-f51c-44c6-aeeb-84930244264a"), _
 ProgId("FenlaNia.FenlaNiaToolbar3")> _
 Public NotInheritable Class FenlaNiaToolbar3
     Inherits BaseToolbar

@@ -1,0 +1,23 @@
+' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.ADF.CATIDs: only the types and members that the
+' project calls, written from its callers (see the README).
+
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesRaster
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.GeoAnalyst
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace ESRI.ArcGIS.ADF.CATIDs
+End Namespace

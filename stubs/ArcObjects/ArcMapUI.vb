@@ -1,0 +1,37 @@
+' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.ArcMapUI: only the types and members that the
+' project calls, written from its callers (see the README).
+
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesRaster
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.GeoAnalyst
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace ESRI.ArcGIS.ArcMapUI
+    Public Interface IBasicDocumentDefaultSymbols
+        Property MarkerSymbol(ParamArray args() As Object) As Object
+        Property LineSymbol(ParamArray args() As Object) As Object
+        Property FillSymbol(ParamArray args() As Object) As Object
+    End Interface
+    Public Interface IMxApplication
+    End Interface
+    Public Interface IMxDocument
+        Property FocusMap(ParamArray args() As Object) As Object
+        Property ActiveView(ParamArray args() As Object) As Object
+        Property SearchTolerance(ParamArray args() As Object) As Object
+        Sub UpdateContents(ParamArray args() As Object)
+        Property PageLayout(ParamArray args() As Object) As Object
+    End Interface
+End Namespace

@@ -1,0 +1,39 @@
+' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.Catalog: only the types and members that the
+' project calls, written from its callers (see the README).
+
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesRaster
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.GeoAnalyst
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace ESRI.ArcGIS.Catalog
+    Public Interface IEnumGxObject
+        Property [Next](ParamArray args() As Object) As Object
+        Sub Reset(ParamArray args() As Object)
+    End Interface
+    Public Interface IGxObject
+        Property FullName(ParamArray args() As Object) As Object
+        Property IsValid(ParamArray args() As Object) As Object
+        Property Category(ParamArray args() As Object) As Object
+        Property ClassID(ParamArray args() As Object) As Object
+        Property InternalObjectName(ParamArray args() As Object) As Object
+    End Interface
+    Public Interface IGxObjectFilter
+    End Interface
+    Public Interface IGxObjectFilterCollection
+        Sub AddFilter(ParamArray args() As Object)
+    End Interface
+End Namespace

@@ -1,0 +1,33 @@
+' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.DataSourcesFile: only the types and members that the
+' project calls, written from its callers (see the README).
+
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesRaster
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.GeoAnalyst
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace ESRI.ArcGIS.DataSourcesFile
+    Public Class DELayerClass
+    End Class
+    Public Class DETin
+    End Class
+    Public Class DETinClass
+    End Class
+    Public Class DETinType
+    End Class
+    Public Class DETinTypeClass
+    End Class
+End Namespace

@@ -1,0 +1,33 @@
+' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.stdole: only the types and members that the
+' project calls, written from its callers (see the README).
+
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Catalog
+Imports ESRI.ArcGIS.CatalogUI
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesRaster
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.GeoAnalyst
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace stdole
+    Public Interface IFontDisp
+        Property Name(ParamArray args() As Object) As Object
+        Property Bold(ParamArray args() As Object) As Object
+        Property Italic(ParamArray args() As Object) As Object
+        Property Underline(ParamArray args() As Object) As Object
+    End Interface
+    Public Interface IUnknown
+    End Interface
+    Public Class StdFont
+    End Class
+End Namespace
