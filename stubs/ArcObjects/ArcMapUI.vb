@@ -25,13 +25,4 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Property LineSymbol(ParamArray args() As Object) As Object
         Property FillSymbol(ParamArray args() As Object) As Object
     End Interface
-    Public Interface IMxApplication
-    End Interface
-    Public Interface IMxDocument
-        Property FocusMap(ParamArray args() As Object) As Object
-        Property ActiveView(ParamArray args() As Object) As Object
-        Property SearchTolerance(ParamArray args() As Object) As Object
-        Sub UpdateContents(ParamArray args() As Object)
-        Property PageLayout(ParamArray args() As Object) As Object
-    End Interface
 End Namespace

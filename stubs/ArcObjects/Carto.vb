@@ -20,16 +20,8 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Carto
-    Public Class FeatureLayer
-    End Class
     Public Class GroupElementClass
     End Class
-    Public Interface IActiveView
-        Property ScreenDisplay(ParamArray args() As Object) As Object
-        Sub Refresh(ParamArray args() As Object)
-        Property Extent(ParamArray args() As Object) As Object
-        Sub PartialRefresh(ParamArray args() As Object)
-    End Interface
     Public Interface IElement
         Property Geometry(ParamArray args() As Object) As Object
         Sub QueryBounds(ParamArray args() As Object)
@@ -45,15 +37,9 @@ Namespace ESRI.ArcGIS.Carto
         Sub Reset(ParamArray args() As Object)
         Property [Next](ParamArray args() As Object) As Object
     End Interface
-    Public Interface IEnumLayer
-        Sub Reset(ParamArray args() As Object)
-        Property [Next](ParamArray args() As Object) As Object
-    End Interface
     Public Interface IFeatureLayer
+        Inherits ILayer
         Property FeatureClass(ParamArray args() As Object) As Object
-        Property Visible(ParamArray args() As Object) As Object
-        Property Name(ParamArray args() As Object) As Object
-        Property Valid(ParamArray args() As Object) As Object
         Property DataSourceType(ParamArray args() As Object) As Object
     End Interface
     Public Interface IFeatureSelection
@@ -80,20 +66,8 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IGroupElement
         Sub AddElement(ParamArray args() As Object)
     End Interface
-    Public Interface ILayer
-        Property Name(ParamArray args() As Object) As Object
-        Property Valid(ParamArray args() As Object) As Object
-        Property Visible(ParamArray args() As Object) As Object
-    End Interface
     Public Interface ILineElement
         Property Symbol(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IMap
-        Property LayerCount(ParamArray args() As Object) As Object
-        Property Layers(ParamArray args() As Object) As Object
-        Property SpatialReference(ParamArray args() As Object) As Object
-        Sub AddLayer(ParamArray args() As Object)
-        Property Layer(ParamArray args() As Object) As Object
     End Interface
     Public Interface IMapFrame
         Property MapScale(ParamArray args() As Object) As Object
@@ -104,9 +78,6 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IPage
         Property Units(ParamArray args() As Object) As Object
     End Interface
-    Public Interface IPageLayout
-        Property Page(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IRasterClassifyColorRampRenderer
         Property ClassCount(ParamArray args() As Object) As Object
         Property Symbol(ParamArray args() As Object) As Object
@@ -114,9 +85,9 @@ Namespace ESRI.ArcGIS.Carto
         Property Label(ParamArray args() As Object) As Object
     End Interface
     Public Interface IRasterLayer
+        Inherits ILayer
         Property Raster(ParamArray args() As Object) As Object
         Sub CreateFromDataset(ParamArray args() As Object)
-        Property Name(ParamArray args() As Object) As Object
         Property FilePath(ParamArray args() As Object) As Object
         Property Renderer(ParamArray args() As Object) As Object
     End Interface
@@ -129,6 +100,7 @@ Namespace ESRI.ArcGIS.Carto
         Property [Text](ParamArray args() As Object) As Object
     End Interface
     Public Interface ITinLayer
+        Inherits ILayer
         Property Dataset(ParamArray args() As Object) As Object
     End Interface
     Public Interface ITinLayer2
@@ -142,14 +114,6 @@ Namespace ESRI.ArcGIS.Carto
     End Class
     Public Class RasterClassifyColorRampRenderer
     End Class
-    Public Class RasterLayer
-    End Class
     Public Class TextElementClass
     End Class
-    Public Class TinLayerClass
-    End Class
-    Public Enum esriViewDrawPhase
-        esriViewGraphics = 0
-        esriViewBackground = 1
-    End Enum
 End Namespace

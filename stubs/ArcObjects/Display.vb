@@ -48,9 +48,6 @@ Namespace ESRI.ArcGIS.Display
     End Interface
     Public Interface IDisplay
     End Interface
-    Public Interface IDisplayTransformation
-        Property ToMapPoint(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IFillSymbol
         Property Outline(ParamArray args() As Object) As Object
     End Interface
@@ -91,13 +88,6 @@ Namespace ESRI.ArcGIS.Display
     End Interface
     Public Interface IRubberBand
         Property TrackNew(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IScreenDisplay
-        Sub StartDrawing(ParamArray args() As Object)
-        Property hDC(ParamArray args() As Object) As Object
-        Property ActiveCache(ParamArray args() As Object) As Object
-        Property DisplayTransformation(ParamArray args() As Object) As Object
-        Sub FinishDrawing(ParamArray args() As Object)
     End Interface
     Public Interface ISimpleFillSymbol
         Property Color(ParamArray args() As Object) As Object

@@ -20,11 +20,6 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Framework
-    Public Interface IApplication
-        Property Document(ParamArray args() As Object) As Object
-        Property hWnd(ParamArray args() As Object) As Object
-        Property FindExtensionByCLSID(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IMouseCursor
         Sub SetCursor(ParamArray args() As Object)
     End Interface

@@ -174,10 +174,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
     Public Interface IGPVariable
     End Interface
-    Public Interface IGeoDataset
-        Property Extent(ParamArray args() As Object) As Object
-        Property SpatialReference(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IGeometryDef
         Property HasZ(ParamArray args() As Object) As Object
         Property HasM(ParamArray args() As Object) As Object

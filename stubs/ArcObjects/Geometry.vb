@@ -20,33 +20,10 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Geometry
-    Public Class Envelope
-    End Class
-    Public Class EnvelopeClass
-    End Class
-    Public Interface IEnvelope
-        Property IsEmpty(ParamArray args() As Object) As Object
-        Sub Intersect(ParamArray args() As Object)
-        Sub Expand(ParamArray args() As Object)
-        Property SpatialReference(ParamArray args() As Object) As Object
-        Sub Project(ParamArray args() As Object)
-        Property XMin(ParamArray args() As Object) As Object
-        Property XMax(ParamArray args() As Object) As Object
-        Property YMin(ParamArray args() As Object) As Object
-        Property YMax(ParamArray args() As Object) As Object
-        Property Width(ParamArray args() As Object) As Object
-        Property Height(ParamArray args() As Object) As Object
-        Property LowerLeft(ParamArray args() As Object) As Object
-        Sub Union(ParamArray args() As Object)
-    End Interface
     Public Interface IGeographicCoordinateSystem
         Property CoordinateUnit(ParamArray args() As Object) As Object
         Property Datum(ParamArray args() As Object) As Object
         Property Name(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IGeometry
-        Property GeometryType(ParamArray args() As Object) As Object
-        Property SpatialReference(ParamArray args() As Object) As Object
     End Interface
     Public Interface IGeometryCollection
         Property GeometryCount(ParamArray args() As Object) As Object
@@ -60,15 +37,6 @@ Namespace ESRI.ArcGIS.Geometry
         Property X(ParamArray args() As Object) As Object
         Property Y(ParamArray args() As Object) As Object
         Sub SetCoords(ParamArray args() As Object)
-    End Interface
-    Public Interface IPoint
-        Property SpatialReference(ParamArray args() As Object) As Object
-        Sub PutCoords(ParamArray args() As Object)
-        Property X(ParamArray args() As Object) As Object
-        Property Y(ParamArray args() As Object) As Object
-        Property Z(ParamArray args() As Object) As Object
-        Property Envelope(ParamArray args() As Object) As Object
-        Sub Project(ParamArray args() As Object)
     End Interface
     Public Interface IPointCollection
         Sub AddPoint(ParamArray args() As Object)
@@ -120,10 +88,6 @@ Namespace ESRI.ArcGIS.Geometry
     Public Interface IZAware
         Property ZAware(ParamArray args() As Object) As Object
     End Interface
-    Public Class Point
-    End Class
-    Public Class PointClass
-    End Class
     Public Class Polygon
     End Class
     Public Class PolygonClass
@@ -152,13 +116,6 @@ Namespace ESRI.ArcGIS.Geometry
     End Class
     Public Class UnknownCoordinateSystemClass
     End Class
-    Public Enum esriGeometryType
-        esriGeometryPoint = 0
-        esriGeometryPolygon = 1
-        esriGeometryPolyline = 2
-        esriGeometryMultiPatch = 3
-        esriGeometryMultipoint = 4
-    End Enum
     Public Enum esriSegmentExtension
         esriNoExtension = 0
     End Enum

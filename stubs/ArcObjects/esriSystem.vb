@@ -61,27 +61,12 @@ Namespace ESRI.ArcGIS.esriSystem
         Property CheckTime(ParamArray args() As Object) As Object
         Property [Continue](ParamArray args() As Object) As Object
     End Interface
-    Public Interface IUID
-        Property Value(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IUnitConverter
         Property ConvertUnits(ParamArray args() As Object) As Object
     End Interface
     Public Class ProgressDialogFactory
     End Class
     Public Class PropertySet
-    End Class
-    Public Class UID
-        Public Property Value(ParamArray args() As Object) As Object
-            Get
-                Return Nothing
-            End Get
-            Set(value As Object)
-            End Set
-        End Property
-    End Class
-    Public Class UIDClass
-        Inherits UID
     End Class
     Public Class UnitConverterClass
     End Class

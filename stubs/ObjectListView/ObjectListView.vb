@@ -70,6 +70,7 @@ Namespace BrightIdeasSoftware
         Public Property UseCellFormatEvents As Boolean
         Public Property UseFiltering As Boolean
         Public Property ModelFilter As IModelFilter
+        ' The next five are kept as settings only; the stand-in's drawing does not depend on them.
         Public Property SelectColumnsOnRightClick As Boolean = True
         Public Property ShowImagesOnSubItems As Boolean
         Public Property ShowSortIndicators As Boolean = True

@@ -1,0 +1,329 @@
+' Stand-in for the ArcMap program (the start): a main window that does ArcMap's part for the
+' extension and no more - a map view with a table of contents, Add Data, the extension's toolbars
+' built from their items by ProgId, and a Commands menu with every command and tool the extension
+' registers. See the README.
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.SystemUI
+
+Namespace ArcMap
+    Public Module Program
+        <STAThread>
+        Public Sub Main(args As String())
+            Application.EnableVisualStyles()
+            Dim main As New MainForm()
+            For Each a As String In args
+                main.AddData(a)
+            Next
+            Application.Run(main)
+        End Sub
+    End Module
+
+    ''' <summary>The application object handed to commands in OnCreate.</summary>
+    Public Class MxApplication
+        Implements IApplication, IMxApplication
+        Private ReadOnly m_form As MainForm
+        Public Sub New(form As MainForm)
+            m_form = form
+        End Sub
+        Public ReadOnly Property Document As IDocument = New MxDocument() Implements IApplication.Document
+        Public ReadOnly Property hWnd As Integer Implements IApplication.hWnd
+            Get
+                Return m_form.Handle.ToInt32()
+            End Get
+        End Property
+        Public Function FindExtensionByCLSID(extensionCLSID As UID) As Object Implements IApplication.FindExtensionByCLSID
+            Return Nothing
+        End Function
+    End Class
+
+    ''' <summary>The extension's classes: registered as ArcMap registers them, found by ProgId.</summary>
+    Public Class Extension
+        Public ReadOnly Types As New List(Of Type)
+        Public Sub New(asm As Assembly)
+            For Each t As Type In asm.GetTypes()
+                Dim reg As MethodInfo = t.GetMethods(BindingFlags.Public Or BindingFlags.Static).FirstOrDefault(Function(m) m.GetCustomAttributes(GetType(ComRegisterFunctionAttribute), False).Length > 0)
+                If reg Is Nothing Then Continue For
+                Types.Add(t)
+                Try
+                    reg.Invoke(Nothing, New Object() {t})
+                Catch ex As Exception
+                    Console.Error.WriteLine("register " & t.FullName & ": " & If(ex.InnerException, ex).Message)
+                End Try
+            Next
+        End Sub
+        Public Function Registered(category As String) As List(Of Type)
+            Dim ids As List(Of String) = Nothing
+            If Not ComponentCategory.Registry.TryGetValue(category, ids) Then Return New List(Of Type)
+            Return Types.Where(Function(t) ids.Contains(t.GUID.ToString().ToLowerInvariant())).ToList()
+        End Function
+        Public Function ByProgId(progId As String) As Type
+            Return Types.FirstOrDefault(Function(t) String.Equals(ProgIdOf(t), progId, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Public Shared Function ProgIdOf(t As Type) As String
+            Dim a = CType(Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
+            Return If(a Is Nothing, t.FullName, a.Value)
+        End Function
+    End Class
+
+    Public Class MainForm
+        Inherits Form
+        Public ReadOnly App As MxApplication
+        Public ReadOnly Ext As Extension
+        Public ReadOnly Commands As New Dictionary(Of Type, ICommand)
+        Public ReadOnly MapView As New MapPanel()
+        Public ReadOnly Toc As New CheckedListBox()
+        Public ReadOnly Status As New StatusStrip()
+        Private ReadOnly m_statusLabel As New ToolStripStatusLabel()
+        Private ReadOnly m_menu As New MenuStrip()
+        Public CurrentTool As ITool
+
+        Public Sub New()
+            Text = "ArcMap"
+            Width = 1000 : Height = 700
+            App = New MxApplication(Me)
+            Ext = New Extension(GetType(FenlaNia.FenlaNiaToolbar3).Assembly)
+
+            Dim split As New SplitContainer() With {.Dock = DockStyle.Fill, .SplitterDistance = 200}
+            Toc.Dock = DockStyle.Fill
+            Toc.CheckOnClick = True
+            MapView.Dock = DockStyle.Fill
+            MapView.Owner = Me
+            split.Panel1.Controls.Add(Toc)
+            split.Panel2.Controls.Add(MapView)
+            Controls.Add(split)
+            Status.Items.Add(m_statusLabel)
+            Controls.Add(Status)
+
+            Dim fileMenu As New ToolStripMenuItem("File")
+            fileMenu.DropDownItems.Add("Add Data...", Nothing, Sub() AddDataDialog())
+            fileMenu.DropDownItems.Add("Exit", Nothing, Sub() Close())
+            m_menu.Items.Add(fileMenu)
+            m_menu.Items.Add(BuildCommandsMenu())
+            For Each tb As Type In Ext.Registered("MxCommandBars")
+                Controls.Add(BuildToolbar(CType(Activator.CreateInstance(tb), BaseToolbar)))
+            Next
+            Controls.Add(m_menu)
+            MainMenuStrip = m_menu
+
+            AddHandler CType(Document, MxDocument).ContentsChanged, Sub() RefreshToc()
+            AddHandler CType(Map, Map).Invalidated, Sub()
+                                                          RefreshToc()
+                                                          MapView.Invalidate()
+                                                      End Sub
+            AddHandler Toc.ItemCheck, Sub(s, e)
+                                          Map.Layer(e.Index).Visible = (e.NewValue = CheckState.Checked)
+                                          MapView.Invalidate()
+                                      End Sub
+        End Sub
+
+        Public ReadOnly Property Document As IMxDocument
+            Get
+                Return CType(App.Document, IMxDocument)
+            End Get
+        End Property
+        Public ReadOnly Property Map As IMap
+            Get
+                Return Document.FocusMap
+            End Get
+        End Property
+
+        ''' <summary>The command object of a class, created once and given the application.</summary>
+        Public Function CommandOf(t As Type) As ICommand
+            Dim cmd As ICommand = Nothing
+            If Not Commands.TryGetValue(t, cmd) Then
+                cmd = CType(Activator.CreateInstance(t), ICommand)
+                Commands(t) = cmd
+                cmd.OnCreate(App)
+            End If
+            Return cmd
+        End Function
+
+        ''' <summary>Runs a command as a click on its button: a tool becomes the map view's tool.</summary>
+        Public Sub Run(cmd As ICommand)
+            If Not cmd.Enabled Then Return
+            If TypeOf cmd Is ITool Then
+                If CurrentTool IsNot Nothing AndAlso CurrentTool IsNot cmd Then CurrentTool.Deactivate()
+                CurrentTool = CType(cmd, ITool)
+                Dim bt = TryCast(cmd, BaseTool)
+                MapView.Cursor = If(bt IsNot Nothing AndAlso bt.CursorObject IsNot Nothing, bt.CursorObject, Cursors.Cross)
+            End If
+            cmd.OnClick()
+        End Sub
+
+        Private Function BuildCommandsMenu() As ToolStripMenuItem
+            Dim menu As New ToolStripMenuItem("Commands")
+            For Each t As Type In Ext.Registered("MxCommands").OrderBy(Function(x) x.Name)
+                Dim cmd As ICommand
+                Try
+                    cmd = CommandOf(t)
+                Catch ex As Exception
+                    Console.Error.WriteLine("create " & t.FullName & ": " & If(ex.InnerException, ex).Message)
+                    Continue For
+                End Try
+                If Not TypeOf cmd Is ICommand Then Continue For
+                Dim cat As String = If(String.IsNullOrEmpty(cmd.Category), "Other", cmd.Category)
+                Dim group = menu.DropDownItems.OfType(Of ToolStripMenuItem)().FirstOrDefault(Function(i) i.Text = cat)
+                If group Is Nothing Then
+                    group = New ToolStripMenuItem(cat)
+                    menu.DropDownItems.Add(group)
+                End If
+                Dim item As New ToolStripMenuItem(If(String.IsNullOrEmpty(cmd.Caption), t.Name, cmd.Caption)) With {.Tag = cmd, .Name = t.Name}
+                AddHandler item.Click, Sub() Run(cmd)
+                group.DropDownItems.Add(item)
+                AddHandler group.DropDownOpening, Sub()
+                                                      item.Enabled = cmd.Enabled
+                                                      item.Checked = cmd.Checked
+                                                  End Sub
+            Next
+            Return menu
+        End Function
+
+        Private Function BuildToolbar(bar As BaseToolbar) As ToolStrip
+            Dim strip As New ToolStrip() With {.Text = bar.Caption, .Name = bar.Name}
+            For Each entry In bar.Items
+                Dim t As Type = Ext.ByProgId(entry.Key)
+                If t Is Nothing Then Continue For
+                If entry.Value AndAlso strip.Items.Count > 0 Then strip.Items.Add(New ToolStripSeparator())
+                Dim cmd As ICommand = CommandOf(t)
+                If TypeOf cmd Is IToolControl Then
+                    Dim ctl As Control = Control.FromHandle(New IntPtr(CType(cmd, IToolControl).hWnd))
+                    If ctl IsNot Nothing Then strip.Items.Add(New ToolStripControlHost(ctl))
+                    Continue For
+                End If
+                Dim button As New ToolStripButton(cmd.Caption) With {.Tag = cmd, .Name = t.Name, .ToolTipText = cmd.Tooltip}
+                Dim bc = TryCast(cmd, BaseCommand)
+                If bc IsNot Nothing AndAlso bc.BitmapImage IsNot Nothing Then button.Image = bc.BitmapImage : button.DisplayStyle = ToolStripItemDisplayStyle.ImageAndText
+                AddHandler button.Click, Sub() Run(cmd)
+                strip.Items.Add(button)
+            Next
+            Return strip
+        End Function
+
+        Private Sub AddDataDialog()
+            Using dlg As New OpenFileDialog() With {.Multiselect = True, .Title = "Add Data",
+                .Filter = "All data|*.asc;*.txt;*.grd;*.shp|Rasters (ASCII grid)|*.asc;*.txt;*.grd|Shapefiles|*.shp|TIN (tin.txt)|tin.txt|All files|*.*"}
+                If dlg.ShowDialog(Me) <> DialogResult.OK Then Return
+                For Each f As String In dlg.FileNames
+                    AddData(f)
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>Adds a raster (ASCII grid), a shapefile or a TIN (its folder or tin.txt) to the focus map.</summary>
+        Public Sub AddData(path As String)
+            Try
+                Dim layer As LayerBase
+                If Directory.Exists(path) OrElse System.IO.Path.GetFileName(path).ToLowerInvariant() = "tin.txt" Then
+                    Dim tin As New TinLayer()
+                    tin.Open(If(Directory.Exists(path), path, System.IO.Path.GetDirectoryName(path)))
+                    layer = tin
+                ElseIf path.ToLowerInvariant().EndsWith(".shp") Then
+                    Dim fl As New FeatureLayer()
+                    fl.Open(path)
+                    layer = fl
+                Else
+                    Dim rl As New RasterLayer()
+                    rl.CreateFromFilePath(path)
+                    layer = rl
+                End If
+                Map.AddLayer(layer)
+                Document.UpdateContents()
+            Catch ex As Exception
+                MessageBox.Show(Me, path & ": " & ex.Message, "Add Data")
+            End Try
+        End Sub
+
+        Private Sub RefreshToc()
+            Toc.Items.Clear()
+            For i As Integer = 0 To Map.LayerCount - 1
+                Toc.Items.Add(Map.Layer(i).Name, Map.Layer(i).Visible)
+            Next
+        End Sub
+
+        Public Sub ShowStatus(text As String)
+            m_statusLabel.Text = text
+        End Sub
+    End Class
+
+    ''' <summary>The map view: draws the focus map's layers and hands mouse and key events to the tool.</summary>
+    Public Class MapPanel
+        Inherits Panel
+        Public Owner As MainForm
+        Public Sub New()
+            DoubleBuffered = True
+            BackColor = Color.White
+            TabStop = True
+        End Sub
+        Private ReadOnly Property Transform As DisplayTransformation
+            Get
+                Return CType(CType(Owner.Map, IActiveView).ScreenDisplay.DisplayTransformation, DisplayTransformation)
+            End Get
+        End Property
+        Protected Overrides Sub OnResize(e As EventArgs)
+            MyBase.OnResize(e)
+            If Owner IsNot Nothing Then Transform.DeviceFrame = ClientSize : Invalidate()
+        End Sub
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            If Owner Is Nothing Then Return
+            Dim t As DisplayTransformation = Transform
+            t.DeviceFrame = ClientSize
+            Dim toScreen As Func(Of Double, Double, PointF) =
+                Function(x, y)
+                    Dim p As New ESRI.ArcGIS.Geometry.Point()
+                    p.PutCoords(x, y)
+                    Dim sx, sy As Integer
+                    t.FromMapPoint(p, sx, sy)
+                    Return New PointF(sx, sy)
+                End Function
+            For i As Integer = Owner.Map.LayerCount - 1 To 0 Step -1
+                Dim l = TryCast(Owner.Map.Layer(i), LayerBase)
+                If l IsNot Nothing AndAlso l.Visible Then l.DrawOn(e.Graphics, toScreen)
+            Next
+        End Sub
+        Private Shared Function ButtonOf(b As MouseButtons) As Integer
+            Return If(b = MouseButtons.Left, 1, If(b = MouseButtons.Right, 2, If(b = MouseButtons.Middle, 4, 0)))
+        End Function
+        Private Shared Function ShiftOf() As Integer
+            Dim k As Keys = Control.ModifierKeys
+            Return If((k And Keys.Shift) <> 0, 1, 0) Or If((k And Keys.Control) <> 0, 2, 0) Or If((k And Keys.Alt) <> 0, 4, 0)
+        End Function
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            MyBase.OnMouseDown(e)
+            Focus()
+            If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnMouseDown(ButtonOf(e.Button), ShiftOf(), e.X, e.Y)
+        End Sub
+        Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
+            MyBase.OnMouseMove(e)
+            If Owner Is Nothing Then Return
+            Dim p = Transform.ToMapPoint(e.X, e.Y)
+            Owner.ShowStatus(String.Format("{0:0.###}, {1:0.###}", p.X, p.Y))
+            If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnMouseMove(ButtonOf(e.Button), ShiftOf(), e.X, e.Y)
+        End Sub
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            MyBase.OnMouseUp(e)
+            If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnMouseUp(ButtonOf(e.Button), ShiftOf(), e.X, e.Y)
+        End Sub
+        Protected Overrides Sub OnDoubleClick(e As EventArgs)
+            MyBase.OnDoubleClick(e)
+            If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnDblClick()
+        End Sub
+        Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+            MyBase.OnKeyDown(e)
+            If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnKeyDown(CInt(e.KeyCode), ShiftOf())
+        End Sub
+        Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
+            MyBase.OnKeyUp(e)
+            If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnKeyUp(CInt(e.KeyCode), ShiftOf())
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,282 @@
+' Stand-in for ESRI ArcObjects: the map layers (raster, feature, TIN) and the files behind them
+' (ESRI ASCII grids, shapefiles through NetTopologySuite, TIN folders), with the members the
+' project calls, written from its callers (see the README). Each layer draws itself for the host.
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports System.Drawing
+Imports System.IO
+
+Namespace ESRI.ArcGIS.DataSourcesRaster
+    ''' <summary>An ESRI ASCII grid: header and cell values, rows from north to south.</summary>
+    Public Class AsciiGrid
+        Public NCols, NRows As Integer
+        Public XLL, YLL, CellSize As Double
+        Public NoData As Double = -9999
+        Public Values As Double(,)
+
+        Public Shared Function Read(path As String) As AsciiGrid
+            Dim g As New AsciiGrid()
+            Dim tokens As New Queue(Of String)(File.ReadAllText(path).Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries))
+            Dim inv = Globalization.CultureInfo.InvariantCulture
+            Dim centre As Boolean
+            While tokens.Count > 0 AndAlso Char.IsLetter(tokens.Peek()(0))
+                Dim key As String = tokens.Dequeue().ToLowerInvariant()
+                Dim v As Double = Double.Parse(tokens.Dequeue(), inv)
+                Select Case key
+                    Case "ncols" : g.NCols = CInt(v)
+                    Case "nrows" : g.NRows = CInt(v)
+                    Case "xllcorner" : g.XLL = v
+                    Case "yllcorner" : g.YLL = v
+                    Case "xllcenter" : g.XLL = v : centre = True
+                    Case "yllcenter" : g.YLL = v
+                    Case "cellsize" : g.CellSize = v
+                    Case "nodata_value" : g.NoData = v
+                End Select
+            End While
+            If centre Then g.XLL -= g.CellSize / 2 : g.YLL -= g.CellSize / 2
+            ReDim g.Values(g.NRows - 1, g.NCols - 1)
+            For r As Integer = 0 To g.NRows - 1
+                For c As Integer = 0 To g.NCols - 1
+                    g.Values(r, c) = Double.Parse(tokens.Dequeue(), inv)
+                Next
+            Next
+            Return g
+        End Function
+
+        Public Sub Write(path As String)
+            Dim inv = Globalization.CultureInfo.InvariantCulture
+            Using w As New StreamWriter(path)
+                w.WriteLine("ncols " & NCols) : w.WriteLine("nrows " & NRows)
+                w.WriteLine("xllcorner " & XLL.ToString("R", inv)) : w.WriteLine("yllcorner " & YLL.ToString("R", inv))
+                w.WriteLine("cellsize " & CellSize.ToString("R", inv)) : w.WriteLine("NODATA_value " & NoData.ToString("R", inv))
+                For r As Integer = 0 To NRows - 1
+                    Dim row(NCols - 1) As String
+                    For c As Integer = 0 To NCols - 1
+                        row(c) = Values(r, c).ToString("R", inv)
+                    Next
+                    w.WriteLine(String.Join(" ", row))
+                Next
+            End Using
+        End Sub
+
+        Public ReadOnly Property Extent As IEnvelope
+            Get
+                Dim e As New Envelope()
+                e.PutCoords(XLL, YLL, XLL + NCols * CellSize, YLL + NRows * CellSize)
+                Return e
+            End Get
+        End Property
+    End Class
+End Namespace
+
+Namespace ESRI.ArcGIS.Carto
+    ''' <summary>What every layer shares: name, visibility, extent and drawing for the host.</summary>
+    Public MustInherit Class LayerBase
+        Implements ILayer, IGeoDataset
+        Public Property Name As String = "" Implements ILayer.Name
+        Public Property Visible As Boolean = True Implements ILayer.Visible
+        Public ReadOnly Property Valid As Boolean Implements ILayer.Valid
+            Get
+                Return Extent IsNot Nothing
+            End Get
+        End Property
+        Public MustOverride ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
+        Public Property SpatialReference As ISpatialReference Implements IGeoDataset.SpatialReference
+        ''' <summary>Draws the layer; toScreen maps map coordinates to view pixels.</summary>
+        Public MustOverride Sub DrawOn(g As Graphics, toScreen As Func(Of Double, Double, PointF))
+    End Class
+
+    ''' <summary>A raster layer over an ASCII grid, drawn in grey from low to high.</summary>
+    Public Class RasterLayer
+        Inherits LayerBase
+        Implements IRasterLayer
+        Public Grid As DataSourcesRaster.AsciiGrid
+        Private m_path As String
+        Public Sub CreateFromFilePath(path As String)
+            Grid = DataSourcesRaster.AsciiGrid.Read(path)
+            m_path = path
+            Name = IO.Path.GetFileName(path)
+        End Sub
+        Public Property FilePath(ParamArray args() As Object) As Object Implements IRasterLayer.FilePath
+            Get
+                Return m_path
+            End Get
+            Set(value As Object)
+                m_path = CStr(value)
+            End Set
+        End Property
+        Public Property Raster(ParamArray args() As Object) As Object Implements IRasterLayer.Raster
+            Get
+                Return Grid
+            End Get
+            Set(value As Object)
+                Grid = CType(value, DataSourcesRaster.AsciiGrid)
+            End Set
+        End Property
+        Private m_renderer As Object
+        Public Property Renderer(ParamArray args() As Object) As Object Implements IRasterLayer.Renderer
+            Get
+                Return m_renderer
+            End Get
+            Set(value As Object)
+                m_renderer = value
+            End Set
+        End Property
+        Public Sub CreateFromDataset(ParamArray args() As Object) Implements IRasterLayer.CreateFromDataset
+            CreateFromFilePath(CStr(args(0)))
+        End Sub
+        Public Overrides ReadOnly Property Extent As IEnvelope
+            Get
+                Return If(Grid Is Nothing, Nothing, Grid.Extent)
+            End Get
+        End Property
+        Public Overrides Sub DrawOn(g As Graphics, toScreen As Func(Of Double, Double, PointF))
+            If Grid Is Nothing Then Return
+            Dim lo As Double = Double.MaxValue, hi As Double = Double.MinValue
+            For Each v As Double In Grid.Values
+                If v <> Grid.NoData Then lo = Math.Min(lo, v) : hi = Math.Max(hi, v)
+            Next
+            Using bmp As New Bitmap(Grid.NCols, Grid.NRows)
+                For r As Integer = 0 To Grid.NRows - 1
+                    For c As Integer = 0 To Grid.NCols - 1
+                        Dim v As Double = Grid.Values(r, c)
+                        If v = Grid.NoData Then Continue For
+                        Dim k As Integer = If(hi > lo, CInt(40 + 215 * (v - lo) / (hi - lo)), 128)
+                        bmp.SetPixel(c, r, Color.FromArgb(k, k, k))
+                    Next
+                Next
+                Dim ul As PointF = toScreen(Grid.XLL, Grid.YLL + Grid.NRows * Grid.CellSize)
+                Dim lr As PointF = toScreen(Grid.XLL + Grid.NCols * Grid.CellSize, Grid.YLL)
+                g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+                g.DrawImage(bmp, RectangleF.FromLTRB(ul.X, ul.Y, lr.X, lr.Y))
+            End Using
+        End Sub
+    End Class
+
+    ''' <summary>A feature layer over a shapefile, read with NetTopologySuite.</summary>
+    Public Class FeatureLayer
+        Inherits LayerBase
+        Implements IFeatureLayer
+        Public Features As New List(Of NetTopologySuite.Features.IFeature)
+        Private m_path As String
+        Public Sub Open(path As String)
+            Features = NetTopologySuite.IO.Esri.Shapefile.ReadAllFeatures(path).Cast(Of NetTopologySuite.Features.IFeature)().ToList()
+            m_path = path
+            Name = IO.Path.GetFileNameWithoutExtension(path)
+        End Sub
+        Public Property FeatureClass(ParamArray args() As Object) As Object Implements IFeatureLayer.FeatureClass
+            Get
+                Return m_path
+            End Get
+            Set(value As Object)
+                Open(CStr(value))
+            End Set
+        End Property
+        Public Property DataSourceType(ParamArray args() As Object) As Object Implements IFeatureLayer.DataSourceType
+            Get
+                Return "Shapefile Feature Class"
+            End Get
+            Set(value As Object)
+            End Set
+        End Property
+        Public Overrides ReadOnly Property Extent As IEnvelope
+            Get
+                If Features.Count = 0 Then Return Nothing
+                Dim env As New NetTopologySuite.Geometries.Envelope()
+                For Each f In Features
+                    env.ExpandToInclude(f.Geometry.EnvelopeInternal)
+                Next
+                Dim e As New Envelope()
+                e.PutCoords(env.MinX, env.MinY, env.MaxX, env.MaxY)
+                Return e
+            End Get
+        End Property
+        Public Overrides Sub DrawOn(g As Graphics, toScreen As Func(Of Double, Double, PointF))
+            For Each f In Features
+                DrawGeometry(g, f.Geometry, toScreen)
+            Next
+        End Sub
+        Private Shared Sub DrawGeometry(g As Graphics, geom As NetTopologySuite.Geometries.Geometry, toScreen As Func(Of Double, Double, PointF))
+            If geom.NumGeometries > 1 Then
+                For i As Integer = 0 To geom.NumGeometries - 1
+                    DrawGeometry(g, geom.GetGeometryN(i), toScreen)
+                Next
+                Return
+            End If
+            Dim pts As PointF() = geom.Coordinates.Select(Function(c) toScreen(c.X, c.Y)).ToArray()
+            If TypeOf geom Is NetTopologySuite.Geometries.Point Then
+                g.FillEllipse(Brushes.DarkGreen, pts(0).X - 3, pts(0).Y - 3, 6, 6)
+            ElseIf TypeOf geom Is NetTopologySuite.Geometries.Polygon AndAlso pts.Length > 2 Then
+                g.FillPolygon(Brushes.Khaki, pts) : g.DrawPolygon(Pens.DarkOliveGreen, pts)
+            ElseIf pts.Length > 1 Then
+                g.DrawLines(Pens.SaddleBrown, pts)
+            End If
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A TIN layer over a TIN folder: tin.txt holds "NODES n" then n lines "x y z", and
+    ''' "TRIANGLES m" then m lines of three node indexes (from 0).
+    ''' </summary>
+    Public Class TinLayer
+        Inherits LayerBase
+        Implements ITinLayer
+        Public Nodes As New List(Of Double())
+        Public Triangles As New List(Of Integer())
+        Public Sub Open(folder As String)
+            Dim inv = Globalization.CultureInfo.InvariantCulture
+            Dim target As List(Of Double()) = Nothing
+            Dim section As String = ""
+            For Each line As String In File.ReadAllLines(Path.Combine(folder, "tin.txt"))
+                Dim p As String() = line.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+                If p.Length = 0 Then Continue For
+                If Char.IsLetter(p(0)(0)) Then
+                    section = p(0).ToUpperInvariant()
+                ElseIf section = "NODES" Then
+                    Nodes.Add(p.Select(Function(s) Double.Parse(s, inv)).ToArray())
+                ElseIf section = "TRIANGLES" Then
+                    Triangles.Add(p.Select(Function(s) Integer.Parse(s, inv)).ToArray())
+                End If
+            Next
+            Name = Path.GetFileName(folder.TrimEnd("/"c, "\"c))
+        End Sub
+        Public Property Dataset(ParamArray args() As Object) As Object Implements ITinLayer.Dataset
+            Get
+                Return Me
+            End Get
+            Set(value As Object)
+            End Set
+        End Property
+        Public Overrides ReadOnly Property Extent As IEnvelope
+            Get
+                If Nodes.Count = 0 Then Return Nothing
+                Dim e As New Envelope()
+                e.PutCoords(Nodes.Min(Function(n) n(0)), Nodes.Min(Function(n) n(1)), Nodes.Max(Function(n) n(0)), Nodes.Max(Function(n) n(1)))
+                Return e
+            End Get
+        End Property
+        Public Overrides Sub DrawOn(g As Graphics, toScreen As Func(Of Double, Double, PointF))
+            For Each t In Triangles
+                Dim pts As PointF() = t.Select(Function(i) toScreen(Nodes(i)(0), Nodes(i)(1))).ToArray()
+                g.DrawPolygon(Pens.SteelBlue, pts)
+            Next
+        End Sub
+    End Class
+    Public Class RasterLayerClass
+        Inherits RasterLayer
+    End Class
+    Public Class FeatureLayerClass
+        Inherits FeatureLayer
+    End Class
+    Public Class TinLayerClass
+        Inherits TinLayer
+    End Class
+End Namespace
+
+Namespace ESRI.ArcGIS.Geodatabase
+    Public Interface IGeoDataset
+        ReadOnly Property Extent As IEnvelope
+        ReadOnly Property SpatialReference As ISpatialReference
+    End Interface
+End Namespace

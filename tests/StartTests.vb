@@ -1,0 +1,103 @@
+Imports FenlaNia
+Imports SurfaceTools
+
+''' <summary>Runs a command's modal dialog: acts on it once it shows, then closes it.</summary>
+Friend Module Dialogs
+    ''' <summary>Message boxes seen (and closed) while a dialog ran.</summary>
+    Public MessagesSeen As Integer
+
+    Public Sub WhenShown(Of T As Form)(run As Action, act As Action(Of T))
+        Dim seen As Boolean, failure As Exception = Nothing
+        Dim timer As New Timer() With {.Interval = 50}
+        Dim closer As New Timer() With {.Interval = 50}
+        MessagesSeen = 0
+        AddHandler closer.Tick, Sub()
+                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                        MessagesSeen += 1
+                                        box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        AddHandler timer.Tick, Sub()
+                                   Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                   If f Is Nothing Then Return
+                                   timer.Stop()
+                                   seen = True
+                                   Try
+                                       act(f)
+                                   Catch ex As Exception
+                                       failure = ex
+                                   End Try
+                                   If Not f.IsDisposed AndAlso f.Visible Then f.Close()
+                               End Sub
+        timer.Start()
+        run()
+        timer.Stop()
+        closer.Stop()
+        If failure IsNot Nothing Then Throw New Exception("in " & GetType(T).Name, failure)
+        Assert.True(seen, GetType(T).Name & " was not shown")
+    End Sub
+
+    Public Function Click(Of TCommand)(main As ArcMap.MainForm) As Action
+        Return Sub() main.Run(main.CommandOf(GetType(TCommand)))
+    End Function
+End Module
+
+Public Class StartTests
+    <Fact>
+    Public Sub StartShowsToolbarAndCommandsMenu()
+        Using main As New ArcMap.MainForm()
+            Dim bar = main.Controls.OfType(Of ToolStrip)().Single(Function(s) s.Name = "FenlaNiaToolbar3")
+            ' The only item whose class is in the extension is the settings command.
+            Assert.Equal({"ETSSettings"}, bar.Items.OfType(Of ToolStripButton)().Select(Function(b) b.Name).ToArray())
+            Dim menu = main.MainMenuStrip.Items.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = "Commands")
+            Dim names = menu.DropDownItems.OfType(Of ToolStripMenuItem)().SelectMany(Function(g) g.DropDownItems.OfType(Of ToolStripMenuItem)()).Select(Function(i) i.Name).ToList()
+            Assert.Contains("ETSAbout", names)
+            Assert.Contains("ETSLog", names)
+            Assert.Contains("ETSSettings", names)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsNoSerialWithoutLicence()
+        Using main As New ArcMap.MainForm()
+            WhenShown(Of AboutForm)(Click(Of ETSAbout)(main),
+                Sub(f)
+                    Assert.Equal("", f.RegisterNoticeLabel.Text)
+                    Assert.Equal("", f.LicensedLabel.Text)
+                End Sub)
+            Assert.False(AppGlobals.GenerationForm.IsLicensed("", ""))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingsOkSavesValuesAndRejectsBadNumbers()
+        Using main As New ArcMap.MainForm()
+            WhenShown(Of SettingsForm)(Click(Of ETSSettings)(main),
+                Sub(f)
+                    f.txtSampleDistance.Text = "12.5"
+                    f.OkButton.PerformClick()
+                End Sub)
+            Assert.Equal(12.5, My.Settings.SampleDistance)
+            ' A distance of zero is refused and the stored value stays.
+            WhenShown(Of SettingsForm)(Click(Of ETSSettings)(main),
+                Sub(f)
+                    f.txtSampleDistance.Text = "0"
+                    f.OkButton.PerformClick()
+                    Assert.Equal(1, MessagesSeen)
+                    Assert.True(f.Visible)
+                End Sub)
+            Assert.Equal(12.5, My.Settings.SampleDistance)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogDialogShowsWhatLogModuleWrote()
+        Dim entry As String = "entry " & Guid.NewGuid().ToString()
+        LogModule.ET_WriteLogEntry(entry, "LogTest", False)
+        Using main As New ArcMap.MainForm()
+            WhenShown(Of LogDialog)(Click(Of ETSLog)(main),
+                Sub(f) Assert.Contains(entry, f.txtLog.Text))
+        End Using
+    End Sub
+End Class
