@@ -709,7 +709,7 @@ Public Class ETS_GPRasterCutFill
 
             ' The pyramid interface is chosen by the first two characters of the version string.
             ' Pyramids are built only when none exist yet.
-            If Left(ET_GetETSVersion(), 2) = csETver Then
+            If Left(ET_GetETSVersion(""), 2) = csETver Then
                 Dim pRPm As IRasterPyramid2
 
                 pRPm = CType(pORstrDEDs, IRasterPyramid2)

@@ -459,7 +459,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
             MyBase.Refresh(hDC)
 
             m_Editor.InvertAgent(currentPoint, 0)
-            If Not (feedback Is Nothing) Then feedback.Refresh(hDC)
+            If Not (feedback Is Nothing) Then CObj(feedback).Refresh(hDC)
 
         Catch ex As System.Exception
         End Try

@@ -202,7 +202,7 @@ Public Class frmZonalStatistics
             Dim pLayer As IFeatureLayer
             pLayer = LayerFunctions.ET_getLayer(strLayer)
             If pLayer Is Nothing Then Exit Sub
-            Zone = pLayer.FeatureClass
+            Zone = CType(pLayer.FeatureClass, IFeatureClass)
             If Zone Is Nothing Then Exit Sub
             stext = cmbRasterLay.Text
             Dim pRasLayer As IRasterLayer
@@ -226,7 +226,7 @@ Public Class frmZonalStatistics
                     Ras = Nothing
                     ' Ras now points to the converted copy, so ras2 must stay alive until
                     ' ZonalStatistics has finished.
-                    Ras = ras2.CreateFullRaster
+                    Ras = CType(ras2.CreateFullRaster, IRaster)
                 End If
             End If
 
@@ -236,7 +236,7 @@ Public Class frmZonalStatistics
 
             'Очистка 
             If Not ras2 Is Nothing Then
-                tempRasterCreated = RasterHelpers.ETG_DeleteTempRaster(ras2)
+                tempRasterCreated = RasterHelpers.ETG_DeleteTempRaster(CType(ras2, IRasterDataset))
             End If
 
             ' The new layer is added to the map only when ZonalStatistics returned a class.

@@ -514,5 +514,66 @@ Partial Module GeoUtilities
 
 #End Region
 
+#Region "Further names"
+
+    ' Licence notices: each shows the "not licensed" notice and grants nothing.
+    Public Function ShowLicenseMessage(ByVal sTitle As String) As Boolean
+        Return ET_ShowNotLicensed(sTitle)
+    End Function
+    Public Function ET_ReportInvalidLic(ByVal sTitle As String) As Boolean
+        Return ET_ShowNotLicensed(sTitle)
+    End Function
+    Public Function ETG_OpenExtensions(ByVal sTitle As String) As Boolean
+        Return ET_ShowNotLicensed(sTitle)
+    End Function
+    Public Function ETG_Demonstrate(ByVal sTitle As String) As Boolean
+        Return ET_ShowNotLicensed(sTitle)
+    End Function
+    Public Function Validate_ET_RES(ByVal sTitle As String) As Boolean
+        Return ET_ShowNotLicensed(sTitle)
+    End Function
+
+    ' Per-run set-up at the start of a tool's Execute.
+    Public Sub ETG_InitializeEDK()
+        ET_InitializeRun()
+    End Sub
+    Public Sub ET_ClearLogMessage()
+        ET_ClearErrorMessages()
+    End Sub
+
+    ' Key filters: decimal numbers, and output names.
+    Public Function ET_CheckDecTextInput(ByVal tBox As TextBox, ByVal ch As Char, ByVal bInteger As Boolean) As Boolean
+        Return ET_NumericKeyFilter(tBox, ch, bInteger)
+    End Function
+    Public Function ETG_BadTextEntered(ByVal tBox As TextBox, ByVal ch As Char, ByVal bUnused As Boolean) As Boolean
+        Return ETT_InputIsOnlyTextAndNumbers(tBox, ch, bUnused)
+    End Function
+
+    ''' <summary>
+    ''' The version of the core engine (ETS40_92.ETS_Core), for the version text of the log.
+    ''' </summary>
+    Public Function ET_GetCoreVersion() As String
+        Return GetType(ETS40_92.ETS_Core).Assembly.GetName().Version.ToString()
+    End Function
+
+    ''' <summary>
+    ''' ET_CompareSrefs of the given spatial reference and the focus map's.
+    ''' </summary>
+    Public Function ET_CompareSrefWithMapSref(ByVal pSref As ESRI.ArcGIS.Geometry.ISpatialReference) As Boolean
+        Dim pApp As ESRI.ArcGIS.Framework.IApplication = CType(FenlaNia.ETHelperFunctions.m_App, ESRI.ArcGIS.Framework.IApplication)
+        Dim pMap As ESRI.ArcGIS.Carto.IMap = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        Return ET_CompareSrefs(pSref, pMap.SpatialReference)
+    End Function
+
+    ''' <summary>
+    ''' The pyramid levels built for new rasters: "-1", all levels (the ArcGIS default). Callers take
+    ''' the IRasterPyramid2 interface only for a setting starting "-2".
+    ''' </summary>
+    Public Function ET_GetPyramidLevel() As String
+        Return "-1"
+    End Function
+
+#End Region
+
 End Module
 End Namespace

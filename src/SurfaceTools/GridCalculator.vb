@@ -403,7 +403,7 @@ Module GridCalculator
 
             ' ReturnCache is reached only when the loops completed and, with a dialog, were not
             ' cancelled.
-            Dim iFlag As Integer = pRPixels.ReturnCache(pOutUnk)
+            pRPixels.ReturnCache(pOutUnk)
 
             If AppGlobals.GenerationForm Is Nothing Then AppGlobals.GenerationForm = New ETS40_92.STE_GenFR
             bSuccess = AppGlobals.GenerationForm.ETS_Finalize2(CType(pRDS, IRasterDataset2))
@@ -919,7 +919,7 @@ Module GridCalculator
                 End If
             End If
 
-            Dim iFlag As Integer = pRPixels.ReturnCache(pOutUnk)
+            pRPixels.ReturnCache(pOutUnk)
 
             iPass = 91
 

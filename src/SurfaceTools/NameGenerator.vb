@@ -31,6 +31,12 @@ Module NameGenerator
     Public Function cn() As String
         Return GetTempFolder()
     End Function
+    Public Function ET_GetTempFolder() As String
+        Return GetTempFolder()
+    End Function
+    Public Function ETG_GetTempPath() As String
+        Return GetTempFolder()
+    End Function
     Public Function ETG_GetHoutRasterMDB() As String
         Return GetTempFolder()
     End Function

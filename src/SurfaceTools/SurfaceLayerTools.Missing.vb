@@ -532,6 +532,9 @@ Partial Module SurfaceLayerTools
     Public Sub ETS_Break(ByVal pLine As IPolyline, ByVal sKind As String)
         ET_ShowLineProfile(pLine, sKind)
     End Sub
+    Public Sub ET_DrawProfileLine(ByVal pLine As IPolyline, ByVal sKind As String)
+        ET_ShowLineProfile(pLine, sKind)
+    End Sub
 
 #End Region
 

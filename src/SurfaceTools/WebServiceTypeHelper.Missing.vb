@@ -162,6 +162,12 @@ Partial Module WebServiceTypeHelper
     Public Function RemovePrefixFromDatasetName(ByVal s As String) As String
         Return ET_CleanGPPath(s)
     End Function
+    Public Function RemovePrefix(ByVal s As String) As String
+        Return ET_CleanGPPath(s)
+    End Function
+    Public Function ET_ManipulateCatalogPath(ByVal s As String) As String
+        Return ET_CleanGPPath(s)
+    End Function
     Public Function RemoveQuotes(ByVal s As String) As String
         Return ET_CleanGPPath(s)
     End Function

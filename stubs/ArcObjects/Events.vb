@@ -6,14 +6,24 @@ Namespace ESRI.ArcGIS.Carto
         Event ElementAdded As IGraphicsContainerEvents_ElementEventHandler
         Event ElementDeleted As IGraphicsContainerEvents_ElementEventHandler
     End Interface
+    Public Delegate Sub IActiveViewEvents_ItemAddedEventHandler(Item As Object)
+    Public Delegate Sub IActiveViewEvents_ItemDeletedEventHandler(Item As Object)
+    Public Delegate Sub IActiveViewEvents_ContentsChangedEventHandler()
+    ''' <summary>The map's events: a layer added or removed, the table of contents changed.</summary>
     Public Interface IActiveViewEvents_Event
+        Event ItemAdded As IActiveViewEvents_ItemAddedEventHandler
+        Event ItemDeleted As IActiveViewEvents_ItemDeletedEventHandler
+        Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler
     End Interface
     Public Interface IMapEvents_Event
     End Interface
 End Namespace
 
 Namespace ESRI.ArcGIS.Framework
+    Public Delegate Sub IDocumentEvents_ActiveViewChangedEventHandler()
+    ''' <summary>The document's events: the focus map or active view was replaced.</summary>
     Public Interface IDocumentEvents_Event
+        Event ActiveViewChanged As IDocumentEvents_ActiveViewChangedEventHandler
     End Interface
 End Namespace
 

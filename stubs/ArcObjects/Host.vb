@@ -42,11 +42,24 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Property SearchTolerance As Double
         Sub UpdateContents()
     End Interface
-    ''' <summary>The map document: one focus map, which is also the active view.</summary>
+    ''' <summary>
+    ''' The map document: one focus map, which is also the active view. Replacing either raises
+    ''' ActiveViewChanged.
+    ''' </summary>
     Public Class MxDocument
-        Implements IDocument, IMxDocument
+        Implements IDocument, IMxDocument, IDocumentEvents_Event
         Public Event ContentsChanged As EventHandler
-        Public Property FocusMap As IMap = New Map() Implements IMxDocument.FocusMap
+        Public Event ActiveViewChanged As IDocumentEvents_ActiveViewChangedEventHandler Implements IDocumentEvents_Event.ActiveViewChanged
+        Private m_map As IMap = New Map()
+        Public Property FocusMap As IMap Implements IMxDocument.FocusMap
+            Get
+                Return m_map
+            End Get
+            Set(value As IMap)
+                m_map = value
+                RaiseEvent ActiveViewChanged()
+            End Set
+        End Property
         Private m_view As IActiveView
         Public Property ActiveView As IActiveView Implements IMxDocument.ActiveView
             Get
@@ -54,13 +67,16 @@ Namespace ESRI.ArcGIS.ArcMapUI
             End Get
             Set(value As IActiveView)
                 m_view = value
+                RaiseEvent ActiveViewChanged()
             End Set
         End Property
         Public ReadOnly Property PageLayout As IPageLayout = New PageLayout() Implements IMxDocument.PageLayout
         Public Property SearchTolerance As Double = 5 Implements IMxDocument.SearchTolerance
-        ''' <summary>Tells the table of contents that the layers changed.</summary>
+        ''' <summary>Tells the table of contents, and the focus map's listeners, that the layers changed.</summary>
         Public Sub UpdateContents() Implements IMxDocument.UpdateContents
             RaiseEvent ContentsChanged(Me, EventArgs.Empty)
+            Dim pMap As Map = TryCast(m_map, Map)
+            If pMap IsNot Nothing Then pMap.RaiseContentsChanged()
         End Sub
     End Class
 End Namespace
@@ -112,13 +128,21 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>
     ''' The map: its layers in drawing order (first on top) and the visible extent; its screen
-    ''' display maps the host's view pixels to map units.
+    ''' display maps the host's view pixels to map units. Adding or deleting a layer raises
+    ''' ItemAdded or ItemDeleted with the layer.
     ''' </summary>
     Public Class Map
-        Implements IMap, IActiveView, IGraphicsLayer
+        Implements IMap, IActiveView, IGraphicsLayer, IActiveViewEvents_Event, IMapEvents_Event
         Private ReadOnly m_layers As New List(Of ILayer)
         ''' <summary>Raised when the view must be drawn again.</summary>
         Public Event Invalidated As EventHandler
+        Public Event ItemAdded As IActiveViewEvents_ItemAddedEventHandler Implements IActiveViewEvents_Event.ItemAdded
+        Public Event ItemDeleted As IActiveViewEvents_ItemDeletedEventHandler Implements IActiveViewEvents_Event.ItemDeleted
+        Public Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler Implements IActiveViewEvents_Event.ContentsChanged
+        ''' <summary>Raises ContentsChanged (the document's UpdateContents calls it).</summary>
+        Public Sub RaiseContentsChanged()
+            RaiseEvent ContentsChanged()
+        End Sub
         Public Property Name As String = "Layers" Implements IMap.Name
         Public Property SpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference Implements IMap.SpatialReference
         Public ReadOnly Property ScreenDisplay As IScreenDisplay = New ScreenDisplay() Implements IActiveView.ScreenDisplay
@@ -146,9 +170,10 @@ Namespace ESRI.ArcGIS.Carto
                 If g IsNot Nothing AndAlso g.Extent IsNot Nothing Then Extent = g.Extent
             End If
             Refresh()
+            RaiseEvent ItemAdded(layer)
         End Sub
         Public Sub DeleteLayer(layer As ILayer) Implements IMap.DeleteLayer
-            m_layers.Remove(layer)
+            If m_layers.Remove(layer) Then RaiseEvent ItemDeleted(layer)
             Refresh()
         End Sub
         ''' <summary>The map's own graphics layer is the map itself.</summary>
