@@ -19,6 +19,11 @@ Namespace ArcMap
         <STAThread>
         Public Sub Main(args As String())
             Application.EnableVisualStyles()
+            ' As ArcMap does, an error in a command is reported and the program goes on.
+            AddHandler Application.ThreadException, Sub(s, e)
+                                                        Console.Error.WriteLine(e.Exception.ToString())
+                                                        MessageBox.Show(e.Exception.Message, "ArcMap")
+                                                    End Sub
             Dim main As New MainForm()
             For Each a As String In args
                 main.AddData(a)
@@ -92,7 +97,8 @@ Namespace ArcMap
             App = New MxApplication(Me)
             Ext = New Extension(GetType(FenlaNia.FenlaNiaToolbar3).Assembly)
 
-            Dim split As New SplitContainer() With {.Dock = DockStyle.Fill, .SplitterDistance = 200}
+            Dim split As New SplitContainer() With {.Dock = DockStyle.Fill, .FixedPanel = FixedPanel.Panel1}
+            AddHandler Load, Sub() split.SplitterDistance = 200
             Toc.Dock = DockStyle.Fill
             Toc.CheckOnClick = True
             MapView.Dock = DockStyle.Fill
@@ -109,7 +115,17 @@ Namespace ArcMap
             m_menu.Items.Add(fileMenu)
             m_menu.Items.Add(BuildCommandsMenu())
             For Each tb As Type In Ext.Registered("MxCommandBars")
-                Controls.Add(BuildToolbar(CType(Activator.CreateInstance(tb), BaseToolbar)))
+                Dim bar = CType(Activator.CreateInstance(tb), BaseToolbar)
+                If TypeOf bar Is BaseMenu Then
+                    Dim items = BuildToolbar(bar).Items.OfType(Of ToolStripItem)().ToList()
+                    Dim menu As New ToolStripMenuItem(bar.Caption) With {.Name = bar.Name}
+                    For Each i In items
+                        menu.DropDownItems.Add(i)
+                    Next
+                    m_menu.Items.Add(menu)
+                Else
+                    Controls.Add(BuildToolbar(bar))
+                End If
             Next
             Controls.Add(m_menu)
             MainMenuStrip = m_menu
@@ -149,7 +165,11 @@ Namespace ArcMap
 
         ''' <summary>Runs a command as a click on its button: a tool becomes the map view's tool.</summary>
         Public Sub Run(cmd As ICommand)
-            If Not cmd.Enabled Then Return
+            Try
+                If Not cmd.Enabled Then Return
+            Catch ex As Exception
+                Console.Error.WriteLine(cmd.GetType().Name & " state: " & ex.Message)
+            End Try
             If TypeOf cmd Is ITool Then
                 If CurrentTool IsNot Nothing AndAlso CurrentTool IsNot cmd Then CurrentTool.Deactivate()
                 CurrentTool = CType(cmd, ITool)
@@ -180,8 +200,12 @@ Namespace ArcMap
                 AddHandler item.Click, Sub() Run(cmd)
                 group.DropDownItems.Add(item)
                 AddHandler group.DropDownOpening, Sub()
-                                                      item.Enabled = cmd.Enabled
-                                                      item.Checked = cmd.Checked
+                                                      Try
+                                                          item.Enabled = cmd.Enabled
+                                                          item.Checked = cmd.Checked
+                                                      Catch ex As Exception
+                                                          Console.Error.WriteLine(t.Name & " state: " & ex.Message)
+                                                      End Try
                                                   End Sub
             Next
             Return menu
