@@ -101,3 +101,56 @@ Public Class StartTests
         End Using
     End Sub
 End Class
+
+Public Class CommandsTests
+    <Fact>
+    Public Sub EveryRegisteredCommandOpensWithoutError()
+        Dim failures As New List(Of String)
+        Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) failures.Add("dialog: " & e.Exception.ToString())
+        AddHandler Application.ThreadException, handler
+        Try
+            Using main As New ArcMap.MainForm()
+                main.AddData(TestData.Grid())
+                Dim closer As New Timer() With {.Interval = 100}
+                AddHandler closer.Tick, Sub()
+                                            For Each f As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x IsNot main AndAlso x.Visible AndAlso x.Modal).ToList()
+                                                f.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                For Each t As Type In main.Ext.Registered("MxCommands")
+                    Try
+                        Dim cmd = main.CommandOf(t)
+                        Dim state = cmd.Enabled.ToString() & cmd.Checked.ToString() & cmd.Caption
+                        cmd.OnClick()
+                    Catch ex As Exception
+                        failures.Add(t.Name & ": " & ex.ToString())
+                    End Try
+                Next
+                closer.Stop()
+                For Each f As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x IsNot main).ToList()
+                    f.Close()
+                Next
+            End Using
+        Finally
+            RemoveHandler Application.ThreadException, handler
+        End Try
+        Assert.True(failures.Count = 0, String.Join(vbLf & vbLf, failures))
+    End Sub
+End Class
+
+Friend Module TestData
+    ''' <summary>A small ASCII grid: a tilted plane with a hill, 20 by 20 cells of 10 units.</summary>
+    Public Function Grid() As String
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "fenlania_test_dem.asc")
+        Dim sb As New Text.StringBuilder("ncols 20" & vbLf & "nrows 20" & vbLf & "xllcorner 1000" & vbLf & "yllcorner 2000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
+        For r As Integer = 0 To 19
+            For c As Integer = 0 To 19
+                sb.Append((100 + c * 2 + 30 * Math.Exp(-((r - 10) ^ 2 + (c - 10) ^ 2) / 20.0)).ToString(Globalization.CultureInfo.InvariantCulture)).Append(" "c)
+            Next
+            sb.Append(vbLf)
+        Next
+        IO.File.WriteAllText(path, sb.ToString())
+        Return path
+    End Function
+End Module

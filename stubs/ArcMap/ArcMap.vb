@@ -50,25 +50,29 @@ Namespace ArcMap
         End Function
     End Class
 
-    ''' <summary>The extension's classes: registered as ArcMap registers them, found by ProgId.</summary>
+    ''' <summary>
+    ''' The extension's classes: registered as ArcMap registers them (each class's register function
+    ''' is called; the categories it registers in during that call are the class's), found by ProgId.
+    ''' </summary>
     Public Class Extension
         Public ReadOnly Types As New List(Of Type)
+        Private ReadOnly m_categories As New Dictionary(Of Type, List(Of String))
         Public Sub New(asm As Assembly)
             For Each t As Type In asm.GetTypes()
                 Dim reg As MethodInfo = t.GetMethods(BindingFlags.Public Or BindingFlags.Static).FirstOrDefault(Function(m) m.GetCustomAttributes(GetType(ComRegisterFunctionAttribute), False).Length > 0)
                 If reg Is Nothing Then Continue For
                 Types.Add(t)
+                Dim before As Integer = ComponentCategory.Registrations.Count
                 Try
                     reg.Invoke(Nothing, New Object() {t})
+                    m_categories(t) = ComponentCategory.Registrations.Skip(before).Select(Function(r) r.Key).ToList()
                 Catch ex As Exception
                     Console.Error.WriteLine("register " & t.FullName & ": " & If(ex.InnerException, ex).Message)
                 End Try
             Next
         End Sub
         Public Function Registered(category As String) As List(Of Type)
-            Dim ids As List(Of String) = Nothing
-            If Not ComponentCategory.Registry.TryGetValue(category, ids) Then Return New List(Of Type)
-            Return Types.Where(Function(t) ids.Contains(t.GUID.ToString().ToLowerInvariant())).ToList()
+            Return Types.Where(Function(t) m_categories.ContainsKey(t) AndAlso m_categories(t).Contains(category)).ToList()
         End Function
         Public Function ByProgId(progId As String) As Type
             Return Types.FirstOrDefault(Function(t) String.Equals(ProgIdOf(t), progId, StringComparison.OrdinalIgnoreCase))

@@ -4,21 +4,19 @@
 Imports ESRI.ArcGIS.SystemUI
 
 Namespace ESRI.ArcGIS.ADF.CATIDs
-    ''' <summary>Component categories: registered class ids (GUID text, lower case) by category.</summary>
+    ''' <summary>
+    ''' Component categories: each registration as (category, key), in order. The key is the class's
+    ''' registry key text as the caller wrote it; the host attributes it to the class whose register
+    ''' function made the call.
+    ''' </summary>
     Public Class ComponentCategory
-        Public Shared ReadOnly Registry As New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
+        Public Shared ReadOnly Registrations As New List(Of KeyValuePair(Of String, String))
         Public Shared Sub Register(category As String, regKey As String)
-            Dim id As String = GuidOf(regKey)
-            If Not Registry.ContainsKey(category) Then Registry(category) = New List(Of String)
-            If Not Registry(category).Contains(id) Then Registry(category).Add(id)
+            Registrations.Add(New KeyValuePair(Of String, String)(category, regKey))
         End Sub
         Public Shared Sub Unregister(category As String, regKey As String)
-            If Registry.ContainsKey(category) Then Registry(category).Remove(GuidOf(regKey))
+            Registrations.RemoveAll(Function(r) r.Key = category AndAlso r.Value = regKey)
         End Sub
-        Private Shared Function GuidOf(regKey As String) As String
-            Dim i As Integer = regKey.LastIndexOf("{"c)
-            Return regKey.Substring(i + 1).TrimEnd("}"c).ToLowerInvariant()
-        End Function
     End Class
     Public Class MxCommands
         Public Shared Sub Register(regKey As String)
