@@ -88,6 +88,13 @@ Public Class StartTests
                     Assert.True(f.Visible)
                 End Sub)
             Assert.Equal(12.5, My.Settings.SampleDistance)
+            ' Cancel keeps what is stored.
+            WhenShown(Of SettingsForm)(Click(Of ETSSettings)(main),
+                Sub(f)
+                    f.txtSampleDistance.Text = "30"
+                    f.CancelBtn.PerformClick()
+                End Sub)
+            Assert.Equal(12.5, My.Settings.SampleDistance)
         End Using
     End Sub
 
@@ -97,7 +104,14 @@ Public Class StartTests
         LogModule.ET_WriteLogEntry(entry, "LogTest", False)
         Using main As New ArcMap.MainForm()
             WhenShown(Of LogDialog)(Click(Of ETSLog)(main),
-                Sub(f) Assert.Contains(entry, f.txtLog.Text))
+                Sub(f)
+                    Assert.Contains(entry, f.txtLog.Text)
+                    ' Clear empties the log file down to its header lines.
+                    f.ClearButton.PerformClick()
+                    Assert.DoesNotContain(entry, f.txtLog.Text)
+                End Sub)
+            WhenShown(Of LogDialog)(Click(Of ETSLog)(main),
+                Sub(f) Assert.DoesNotContain(entry, f.txtLog.Text))
         End Using
     End Sub
 End Class
@@ -108,6 +122,7 @@ Public Class CommandsTests
         Dim failures As New List(Of String)
         Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) failures.Add("dialog: " & e.Exception.ToString())
         AddHandler Application.ThreadException, handler
+        TestData.RegisterBrowser()
         Try
             Using main As New ArcMap.MainForm()
                 main.AddData(TestData.Grid())
@@ -140,6 +155,16 @@ Public Class CommandsTests
 End Class
 
 Friend Module TestData
+    ''' <summary>Registers a default web browser (a script that notes its argument), as a desktop has one.</summary>
+    Public Function RegisterBrowser() As String
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "fenlania_browser")
+        IO.Directory.CreateDirectory(dir)
+        Dim browser As String = IO.Path.Combine(dir, "browser.exe")
+        IO.File.WriteAllText(browser, "#!/bin/sh" & vbLf & "echo ""$@"" > """ & browser & ".txt""" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & browser).WaitForExit()
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("http\Shell\Open\Command").SetValue("", """" & browser & """ ""%1""")
+        Return browser & ".txt"
+    End Function
     ''' <summary>A small ASCII grid: a tilted plane with a hill, 20 by 20 cells of 10 units.</summary>
     Public Function Grid() As String
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "fenlania_test_dem.asc")
