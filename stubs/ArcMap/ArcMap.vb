@@ -139,6 +139,7 @@ Namespace ArcMap
                                                           RefreshToc()
                                                           MapView.Invalidate()
                                                       End Sub
+            AddHandler CType(CType(Map, IActiveView).ScreenDisplay, ScreenDisplay).Drawn, Sub() MapView.Invalidate()
             AddHandler Toc.ItemCheck, Sub(s, e)
                                           Map.Layer(e.Index).Visible = (e.NewValue = CheckState.Checked)
                                           MapView.Invalidate()
@@ -282,7 +283,11 @@ Namespace ArcMap
         End Sub
     End Class
 
-    ''' <summary>The map view: draws the focus map's layers and hands mouse and key events to the tool.</summary>
+    ''' <summary>
+    ''' The map view: draws the focus map's layers, then its graphic elements (the selected ones
+    ''' framed), then what was drawn straight onto its screen display, and hands mouse and key
+    ''' events to the tool.
+    ''' </summary>
     Public Class MapPanel
         Inherits Panel
         Public Owner As MainForm
@@ -316,6 +321,17 @@ Namespace ArcMap
             For i As Integer = Owner.Map.LayerCount - 1 To 0 Step -1
                 Dim l = TryCast(Owner.Map.Layer(i), LayerBase)
                 If l IsNot Nothing AndAlso l.Visible Then l.DrawOn(e.Graphics, toScreen)
+            Next
+            Dim view = TryCast(Owner.Map, ActiveView)
+            If view Is Nothing Then Return
+            For Each el As IElement In view.Elements
+                GraphicsPainter.DrawElement(e.Graphics, toScreen, el)
+            Next
+            For Each el As IElement In view.SelectedElements
+                GraphicsPainter.DrawSelection(e.Graphics, toScreen, el, view.ScreenDisplay)
+            Next
+            For Each d In CType(view.ScreenDisplay, ScreenDisplay).Drawings
+                GraphicsPainter.DrawShape(e.Graphics, toScreen, d.Key, d.Value, Nothing)
             Next
         End Sub
         Private Shared Function ButtonOf(b As MouseButtons) As Integer
@@ -354,4 +370,80 @@ Namespace ArcMap
             If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnKeyUp(CInt(e.KeyCode), ShiftOf())
         End Sub
     End Class
+
+    ''' <summary>
+    ''' Draws graphic elements and display drawings with their symbols (SymbolGdi); a shape whose
+    ''' symbol is missing or of another kind is drawn in black.
+    ''' </summary>
+    Public Module GraphicsPainter
+        Public Sub DrawElement(g As Graphics, toScreen As Func(Of Double, Double, PointF), el As IElement)
+            Try
+                If TypeOf el Is GroupElementClass Then
+                    For Each member As IElement In CType(el, GroupElementClass).Elements
+                        DrawElement(g, toScreen, member)
+                    Next
+                ElseIf TypeOf el Is ITextElement Then
+                    DrawShape(g, toScreen, CType(el, ITextElement).Symbol, el.Geometry, CType(el, ITextElement).Text)
+                ElseIf TypeOf el Is IMarkerElement Then
+                    DrawShape(g, toScreen, CType(el, IMarkerElement).Symbol, el.Geometry, Nothing)
+                ElseIf TypeOf el Is ILineElement Then
+                    DrawShape(g, toScreen, CType(el, ILineElement).Symbol, el.Geometry, Nothing)
+                ElseIf TypeOf el Is IFillShapeElement Then
+                    DrawShape(g, toScreen, CType(el, IFillShapeElement).Symbol, el.Geometry, Nothing)
+                End If
+            Catch ex As Exception
+                Console.Error.WriteLine("draw element: " & ex.Message)
+            End Try
+        End Sub
+
+        ''' <summary>Frames a selected element's bounds with a dashed line.</summary>
+        Public Sub DrawSelection(g As Graphics, toScreen As Func(Of Double, Double, PointF), el As IElement, display As IScreenDisplay)
+            Dim b As New ESRI.ArcGIS.Geometry.Envelope()
+            el.QueryBounds(display, b)
+            If b.IsEmpty Then Return
+            Dim p0 As PointF = toScreen(b.XMin, b.YMax), p1 As PointF = toScreen(b.XMax, b.YMin)
+            Using pen As New Pen(Color.DarkCyan) With {.DashStyle = Drawing2D.DashStyle.Dash}
+                g.DrawRectangle(pen, p0.X, p0.Y, Math.Max(1, p1.X - p0.X), Math.Max(1, p1.Y - p0.Y))
+            End Using
+        End Sub
+
+        ''' <summary>Draws text at a point, a marker on a point, or the lines or areas of a shape.</summary>
+        Public Sub DrawShape(g As Graphics, toScreen As Func(Of Double, Double, PointF), symbol As Object, geometry As ESRI.ArcGIS.Geometry.IGeometry, text As String)
+            Dim parts = GeometryParts.PartsOf(geometry)
+            If parts.Count = 0 OrElse parts(0).Count = 0 Then Return
+            Dim screen = parts.Select(Function(p) p.Select(Function(v) toScreen(v.X, v.Y)).ToArray()).ToList()
+            Dim at As PointF = screen(0)(0)
+            If text IsNot Nothing Then
+                If TypeOf symbol Is ITextSymbol Then
+                    SymbolGdi.DrawText(g, CType(symbol, ITextSymbol), text, at)
+                Else
+                    g.DrawString(text, SystemFonts.DefaultFont, Brushes.Black, at)
+                End If
+            ElseIf TypeOf geometry Is ESRI.ArcGIS.Geometry.IPoint Then
+                If TypeOf symbol Is IMarkerSymbol Then
+                    SymbolGdi.DrawMarker(g, CType(symbol, IMarkerSymbol), at)
+                Else
+                    g.FillEllipse(Brushes.Black, at.X - 4, at.Y - 4, 8, 8)
+                End If
+            Else
+                Using path As New Drawing2D.GraphicsPath(Drawing2D.FillMode.Alternate)
+                    Dim area As Boolean = GeometryParts.IsArea(geometry)
+                    For Each part In screen
+                        If area AndAlso part.Length >= 3 Then
+                            path.AddPolygon(part)
+                        ElseIf Not area AndAlso part.Length >= 2 Then
+                            path.StartFigure()
+                            path.AddLines(part)
+                        End If
+                    Next
+                    If path.PointCount = 0 Then Return
+                    If (TypeOf symbol Is ILineSymbol OrElse TypeOf symbol Is IFillSymbol) AndAlso TypeOf symbol Is ISymbol Then
+                        SymbolGdi.DrawShape(g, CType(symbol, ISymbol), path)
+                    Else
+                        g.DrawPath(Pens.Black, path)
+                    End If
+                End Using
+            End If
+        End Sub
+    End Module
 End Namespace

@@ -1,5 +1,6 @@
 ' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.Carto: only the types and members that the
-' project calls, written from its callers (see the README).
+' project calls, written from its callers (see the README). The graphic elements and the graphics
+' container are in Elements.vb; the map, page layout and map frame in Host.vb.
 
 Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.ADF.CATIDs
@@ -20,22 +21,20 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Carto
-    Public Class GroupElementClass
-    End Class
     Public Interface IElement
-        Property Geometry(ParamArray args() As Object) As Object
-        Sub QueryBounds(ParamArray args() As Object)
+        Property Geometry As IGeometry
+        Sub QueryBounds(Display As IDisplay, Bounds As IEnvelope)
     End Interface
     Public Interface IElementProperties
-        Property Name(ParamArray args() As Object) As Object
+        Property Name As String
+        Property CustomProperty As Object
     End Interface
     Public Interface IElementProperties2
-        Property CustomProperty(ParamArray args() As Object) As Object
-        Property Name(ParamArray args() As Object) As Object
+        Inherits IElementProperties
     End Interface
     Public Interface IEnumElement
-        Sub Reset(ParamArray args() As Object)
-        Property [Next](ParamArray args() As Object) As Object
+        Sub Reset()
+        Function [Next]() As IElement
     End Interface
     Public Interface IFeatureLayer
         Inherits ILayer
@@ -46,37 +45,40 @@ Namespace ESRI.ArcGIS.Carto
         Property SelectionSet(ParamArray args() As Object) As Object
     End Interface
     Public Interface IFillShapeElement
-        Property Symbol(ParamArray args() As Object) As Object
+        Property Symbol As IFillSymbol
+    End Interface
+    Public Interface IFrameElement
     End Interface
     Public Interface IGraphicsContainer
-        Sub Reset(ParamArray args() As Object)
-        Property [Next](ParamArray args() As Object) As Object
-        Property LocateElements(ParamArray args() As Object) As Object
-        Sub AddElement(ParamArray args() As Object)
-        Property FindFrame(ParamArray args() As Object) As Object
-        Sub DeleteElement(ParamArray args() As Object)
+        Sub AddElement(Element As IElement, zorder As Integer)
+        Sub DeleteElement(Element As IElement)
+        Sub Reset()
+        Function [Next]() As IElement
+        Function LocateElements(Point As IPoint, Tolerance As Double) As IEnumElement
+        Function FindFrame(frameObject As Object) As IFrameElement
     End Interface
     Public Interface IGraphicsContainerSelect
-        Sub UnselectAllElements(ParamArray args() As Object)
-        Sub SelectElement(ParamArray args() As Object)
-        Property ElementSelectionCount(ParamArray args() As Object) As Object
-        Property SelectionBounds(ParamArray args() As Object) As Object
-        Property SelectedElement(ParamArray args() As Object) As Object
+        ReadOnly Property ElementSelectionCount As Integer
+        ReadOnly Property SelectionBounds(Display As IDisplay) As IEnvelope
+        Function SelectedElement(Index As Integer) As IElement
+        Sub SelectElement(Element As IElement)
+        Sub UnselectAllElements()
     End Interface
     Public Interface IGroupElement
-        Sub AddElement(ParamArray args() As Object)
+        Sub AddElement(Element As IElement)
     End Interface
     Public Interface ILineElement
-        Property Symbol(ParamArray args() As Object) As Object
+        Property Symbol As ILineSymbol
     End Interface
     Public Interface IMapFrame
-        Property MapScale(ParamArray args() As Object) As Object
+        Inherits IFrameElement
+        Property MapScale As Double
     End Interface
     Public Interface IMarkerElement
-        Property Symbol(ParamArray args() As Object) As Object
+        Property Symbol As IMarkerSymbol
     End Interface
     Public Interface IPage
-        Property Units(ParamArray args() As Object) As Object
+        Property Units As esriUnits
     End Interface
     Public Interface IRasterClassifyColorRampRenderer
         Property ClassCount(ParamArray args() As Object) As Object
@@ -96,8 +98,8 @@ Namespace ESRI.ArcGIS.Carto
         Sub Update(ParamArray args() As Object)
     End Interface
     Public Interface ITextElement
-        Property Symbol(ParamArray args() As Object) As Object
-        Property [Text](ParamArray args() As Object) As Object
+        Property Symbol As ITextSymbol
+        Property [Text] As String
     End Interface
     Public Interface ITinLayer
         Inherits ILayer
@@ -106,14 +108,6 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface ITinLayer2
         Property Dataset(ParamArray args() As Object) As Object
     End Interface
-    Public Class LineElementClass
-    End Class
-    Public Class MarkerElementClass
-    End Class
-    Public Class PolygonElementClass
-    End Class
     Public Class RasterClassifyColorRampRenderer
-    End Class
-    Public Class TextElementClass
     End Class
 End Namespace

@@ -1,10 +1,12 @@
 ' Stand-in for the ESRI ArcObjects event interfaces and the Editor coclass: only the events that
 ' the project handles, written from its callers (see the README).
 Namespace ESRI.ArcGIS.Carto
-    Public Delegate Sub IGraphicsContainerEvents_ElementEventHandler(Element As IElement)
+    Public Delegate Sub IGraphicsContainerEvents_ElementAddedEventHandler(Element As IElement)
+    Public Delegate Sub IGraphicsContainerEvents_ElementDeletedEventHandler(Element As IElement)
+    ''' <summary>A graphics container's events: an element added to it or deleted from it.</summary>
     Public Interface IGraphicsContainerEvents_Event
-        Event ElementAdded As IGraphicsContainerEvents_ElementEventHandler
-        Event ElementDeleted As IGraphicsContainerEvents_ElementEventHandler
+        Event ElementAdded As IGraphicsContainerEvents_ElementAddedEventHandler
+        Event ElementDeleted As IGraphicsContainerEvents_ElementDeletedEventHandler
     End Interface
     Public Delegate Sub IActiveViewEvents_ItemAddedEventHandler(Item As Object)
     Public Delegate Sub IActiveViewEvents_ItemDeletedEventHandler(Item As Object)

@@ -1,5 +1,7 @@
 ' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.Geodatabase: only the types and members that the
 ' project calls, written from its callers (see the README).
+' The fields (at the end) are written by hand; this namespace's geoprocessing types (messages, values,
+' data types, data elements) are in GP.vb.
 
 Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.ADF.CATIDs
@@ -20,67 +22,17 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Geodatabase
-    Public Class DEFeatureClass
-    End Class
-    Public Class DEFeatureClassClass
-    End Class
-    Public Class DEFeatureClassType
-    End Class
-    Public Class DEFeatureClassTypeClass
-    End Class
-    Public Class DEFile
-    End Class
-    Public Class DEFileClass
-    End Class
-    Public Class DEFileType
-    End Class
-    Public Class DEFileTypeClass
-    End Class
-    Public Class DEGeoDatasetType
-    End Class
-    Public Class DELayer
-    End Class
-    Public Class DETextFile
-    End Class
     Public Class DEUtilities
+        Implements IDEUtilities
     End Class
     Public Class DEUtilitiesClass
-    End Class
-    Public Class Field
+        Inherits DEUtilities
     End Class
     Public Class FieldChecker
     End Class
-    Public Class FieldClass
-    End Class
-    Public Class FieldType
-    End Class
-    Public Class FieldTypeClass
-    End Class
-    Public Class Fields
-    End Class
-    Public Class FieldsClass
-    End Class
-    Public Class GPMessages
-    End Class
-    Public Class GPMessagesClass
-    End Class
-    Public Interface IDEFeatureClass
-        Property ShapeType(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IDEGeoDataset
-        Property Extent(ParamArray args() As Object) As Object
-        Property SpatialReference(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IDETable
-        Property Fields(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IDETin
-    End Interface
     Public Interface IDEUtilities
     End Interface
     Public Interface IDEWorkspace
-    End Interface
-    Public Interface IDataElement
     End Interface
     Public Interface IDataset
         Property Workspace(ParamArray args() As Object) As Object
@@ -124,59 +76,9 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property CanDelete(ParamArray args() As Object) As Object
         Sub DeleteByName(ParamArray args() As Object)
     End Interface
-    Public Interface IField
-        Property [Type](ParamArray args() As Object) As Object
-        Property Name(ParamArray args() As Object) As Object
-        Property GeometryDef(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IFieldChecker
         Property ValidateWorkspace(ParamArray args() As Object) As Object
         Property ValidateTableName(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IFieldEdit
-        Property Name_2(ParamArray args() As Object) As Object
-        Property Type_2(ParamArray args() As Object) As Object
-        Property Name(ParamArray args() As Object) As Object
-        Property [Type](ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IFields
-        Property FieldCount(ParamArray args() As Object) As Object
-        Property Field(ParamArray args() As Object) As Object
-        Property FindField(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IFieldsEdit
-        Property FindField(ParamArray args() As Object) As Object
-        Sub AddField(ParamArray args() As Object)
-    End Interface
-    Public Interface IGPCodedValueDomain
-        Sub AddStringCode(ParamArray args() As Object)
-    End Interface
-    Public Interface IGPDataType
-    End Interface
-    Public Interface IGPDomain
-    End Interface
-    Public Interface IGPMessage
-    End Interface
-    Public Interface IGPMessages
-        Property GetMessage(ParamArray args() As Object) As Object
-        Sub ReplaceError(ParamArray args() As Object)
-        Sub AddError(ParamArray args() As Object)
-        Sub AddWarning(ParamArray args() As Object)
-        Sub ReplaceWarning(ParamArray args() As Object)
-    End Interface
-    Public Interface IGPType
-    End Interface
-    Public Interface IGPValue
-        Property IsEmpty(ParamArray args() As Object) As Object
-        Property GetAsText(ParamArray args() As Object) As Object
-        Function SetAsText(ParamArray args() As Object) As Object
-        Property DataType(ParamArray args() As Object) As Object
-    End Interface
-    Public Interface IGPVariable
-    End Interface
-    Public Interface IGeometryDef
-        Property HasZ(ParamArray args() As Object) As Object
-        Property HasM(ParamArray args() As Object) As Object
     End Interface
     Public Interface IInvalidArea
         Property Display(ParamArray args() As Object) As Object
@@ -284,7 +186,9 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
     Public Class InvalidAreaClass
     End Class
+    ''' <summary>The callers name the pixel-block origin point under this namespace.</summary>
     Public Class Pnt
+        Inherits ESRI.ArcGIS.Geometry.PntClass
     End Class
     Public Class QueryAttributes
     End Class
@@ -298,18 +202,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Enum
     Public Enum esriFeatureType
         esriFTAnnotation = 0
-    End Enum
-    Public Enum esriFieldType
-        esriFieldTypeString = 0
-        esriFieldTypeSmallInteger = 1
-        esriFieldTypeInteger = 2
-        esriFieldTypeSingle = 3
-        esriFieldTypeDouble = 4
-        esriFieldTypeGeometry = 5
-        esriFieldTypeDate = 6
-    End Enum
-    Public Enum esriGPMessageType
-        esriGPMessageTypeError = 0
     End Enum
     Public Enum esriGPRasterBandType
         esriGPRasterBandTypeGeneric = 0
@@ -338,4 +230,140 @@ Namespace ESRI.ArcGIS.Geodatabase
         PT_UCHAR = 9
         PT_CHAR = 10
     End Enum
+    ' ---- fields ----
+
+    Public Enum esriFieldType
+        esriFieldTypeSmallInteger = 0
+        esriFieldTypeInteger = 1
+        esriFieldTypeSingle = 2
+        esriFieldTypeDouble = 3
+        esriFieldTypeString = 4
+        esriFieldTypeDate = 5
+        esriFieldTypeOID = 6
+        esriFieldTypeGeometry = 7
+    End Enum
+    Public Interface IGeometryDef
+        ReadOnly Property HasZ As Boolean
+        ReadOnly Property HasM As Boolean
+    End Interface
+    ''' <summary>The geometry of a shape field: whether it has Z and M values.</summary>
+    Public Class GeometryDef
+        Implements IGeometryDef, IClone
+        Public Property HasZ As Boolean Implements IGeometryDef.HasZ
+        Public Property HasM As Boolean Implements IGeometryDef.HasM
+        Public Function Clone() As IClone Implements IClone.Clone
+            Return CType(MemberwiseClone(), IClone)
+        End Function
+    End Class
+
+    Public Interface IField
+        ReadOnly Property Name As String
+        ReadOnly Property Type As esriFieldType
+        ReadOnly Property GeometryDef As IGeometryDef
+    End Interface
+    ''' <summary>As in COM, Name and Type can be set here too (the _2 names are .NET's for the same).</summary>
+    Public Interface IFieldEdit
+        Inherits IField
+        Shadows Property Name As String
+        Shadows Property Type As esriFieldType
+        WriteOnly Property Name_2 As String
+        WriteOnly Property Type_2 As esriFieldType
+    End Interface
+    ''' <summary>
+    ''' A field: name, type and, for a shape field, its geometry. As a tool parameter's value
+    ''' (data type Field) its text is its name, and its type is known once it is set.
+    ''' </summary>
+    Public Class Field
+        Inherits GPValueBase
+        Implements IFieldEdit
+        Private m_name As String = ""
+        Private m_type As esriFieldType
+        Public Sub New()
+        End Sub
+        Public Sub New(name As String, type As esriFieldType)
+            Me.Name = name : Me.Type = type
+        End Sub
+        Public Property Name As String Implements IField.Name, IFieldEdit.Name, IFieldEdit.Name_2
+            Get
+                Return m_name
+            End Get
+            Set(value As String)
+                m_name = If(value, "")
+            End Set
+        End Property
+        ''' <summary>Whether Type was set (a field named only by its text has no type yet).</summary>
+        Public Property TypeKnown As Boolean
+        Public Property Type As esriFieldType Implements IField.Type, IFieldEdit.Type, IFieldEdit.Type_2
+            Get
+                Return m_type
+            End Get
+            Set(value As esriFieldType)
+                m_type = value : TypeKnown = True
+            End Set
+        End Property
+        Public Property GeometryDef As IGeometryDef Implements IField.GeometryDef
+        Public Overrides ReadOnly Property DataType As IGPDataType
+            Get
+                Return New FieldType()
+            End Get
+        End Property
+        Public Overrides Function GetAsText() As String
+            Return m_name
+        End Function
+        Public Overrides Function SetAsText(text As String) As IGPMessage
+            m_name = If(text, "").Trim() : TypeKnown = False
+            Return Ok()
+        End Function
+        Public Overrides Sub Empty()
+            m_name = "" : TypeKnown = False
+        End Sub
+        Public Overrides Function Clone() As IClone
+            Dim c As Field = CType(MyBase.Clone(), Field)
+            If TypeOf GeometryDef Is IClone Then c.GeometryDef = CType(CType(GeometryDef, IClone).Clone(), IGeometryDef)
+            Return c
+        End Function
+    End Class
+    Public Class FieldClass
+        Inherits Field
+    End Class
+
+    Public Interface IFields
+        ReadOnly Property FieldCount As Integer
+        ReadOnly Property Field(index As Integer) As IField
+        Function FindField(name As String) As Integer
+    End Interface
+    Public Interface IFieldsEdit
+        Inherits IFields
+        Sub AddField(field As IField)
+    End Interface
+    ''' <summary>Fields in order; FindField compares names without case and gives -1 when absent.</summary>
+    Public Class Fields
+        Implements IFieldsEdit, IClone
+        Private m_fields As New List(Of IField)
+        Public ReadOnly Property FieldCount As Integer Implements IFields.FieldCount
+            Get
+                Return m_fields.Count
+            End Get
+        End Property
+        Public ReadOnly Property Field(index As Integer) As IField Implements IFields.Field
+            Get
+                Return m_fields(index)
+            End Get
+        End Property
+        Public Function FindField(name As String) As Integer Implements IFields.FindField
+            Return m_fields.FindIndex(Function(f) String.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Public Sub AddField(field As IField) Implements IFieldsEdit.AddField
+            m_fields.Add(field)
+        End Sub
+        ''' <summary>A copy holding copies of the fields.</summary>
+        Public Function Clone() As IClone Implements IClone.Clone
+            Dim c As Fields = CType(MemberwiseClone(), Fields)
+            c.m_fields = m_fields.Select(Function(f) If(TypeOf f Is IClone, CType(CType(f, IClone).Clone(), IField), f)).ToList()
+            Return c
+        End Function
+    End Class
+    Public Class FieldsClass
+        Inherits Fields
+    End Class
 End Namespace

@@ -1,5 +1,7 @@
 ' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.Geometry: the core geometry types (geometry,
 ' point, envelope) with the members the project calls, written from its callers (see the README).
+Imports ESRI.ArcGIS.esriSystem
+
 Namespace ESRI.ArcGIS.Geometry
     Public Enum esriGeometryType
         esriGeometryNull = 0
@@ -32,6 +34,10 @@ Namespace ESRI.ArcGIS.Geometry
         Sub PutCoords(X As Double, Y As Double)
         Sub QueryCoords(ByRef X As Double, ByRef Y As Double)
     End Interface
+    ''' <summary>Whether a geometry carries Z values.</summary>
+    Public Interface IZAware
+        Property ZAware As Boolean
+    End Interface
     Public Interface IEnvelope
         Inherits IGeometry
         Property XMin As Double
@@ -49,10 +55,11 @@ Namespace ESRI.ArcGIS.Geometry
         Sub Intersect(inEnvelope As IEnvelope)
     End Interface
 
-    ''' <summary>What every geometry shares: its spatial reference and emptiness.</summary>
+    ''' <summary>What every geometry shares: its spatial reference, Z awareness, emptiness, copying.</summary>
     Public MustInherit Class GeometryBase
-        Implements IGeometry
+        Implements IGeometry, IZAware, IClone
         Public Property SpatialReference As ISpatialReference Implements IGeometry.SpatialReference
+        Public Property ZAware As Boolean Implements IZAware.ZAware
         Public MustOverride ReadOnly Property GeometryType As esriGeometryType Implements IGeometry.GeometryType
         Public MustOverride ReadOnly Property Envelope As IEnvelope Implements IGeometry.Envelope
         Public MustOverride ReadOnly Property IsEmpty As Boolean Implements IGeometry.IsEmpty
@@ -61,6 +68,10 @@ Namespace ESRI.ArcGIS.Geometry
         Public Sub Project(newReferenceSystem As ISpatialReference) Implements IGeometry.Project
             SpatialReference = newReferenceSystem
         End Sub
+        ''' <summary>A copy of the geometry (the spatial reference is shared, as ArcObjects does).</summary>
+        Public Overridable Function Clone() As IClone Implements IClone.Clone
+            Return CType(MemberwiseClone(), IClone)
+        End Function
     End Class
 
     Public Class Point
@@ -84,7 +95,8 @@ Namespace ESRI.ArcGIS.Geometry
                 m_y = value : m_empty = False
             End Set
         End Property
-        Public Property Z As Double Implements IPoint.Z
+        ''' <summary>NaN until set, as for a new ArcObjects point.</summary>
+        Public Property Z As Double = Double.NaN Implements IPoint.Z
         Public Sub PutCoords(X As Double, Y As Double) Implements IPoint.PutCoords
             Me.X = X : Me.Y = Y
         End Sub
@@ -110,7 +122,7 @@ Namespace ESRI.ArcGIS.Geometry
             End Get
         End Property
         Public Overrides Sub SetEmpty()
-            m_empty = True : m_x = 0 : m_y = 0 : Z = 0
+            m_empty = True : m_x = 0 : m_y = 0 : Z = Double.NaN
         End Sub
     End Class
     Public Class PointClass

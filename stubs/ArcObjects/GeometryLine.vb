@@ -2,10 +2,9 @@
 ' transform interface that the profile window calls (cross section, line-of-sight rotation), written
 ' by hand from its callers (see the README).
 Namespace ESRI.ArcGIS.Geometry
+    ''' <summary>A straight segment (ILine : ISegment : ICurve in ArcObjects).</summary>
     Public Interface ILine
-        Property FromPoint As IPoint
-        Property ToPoint As IPoint
-        ReadOnly Property Length As Double
+        Inherits ICurve
         Sub PutCoords(fromPoint As IPoint, toPoint As IPoint)
     End Interface
 
@@ -14,19 +13,18 @@ Namespace ESRI.ArcGIS.Geometry
         Sub Rotate(Origin As IPoint, rotationAngle As Double)
     End Interface
 
-    ''' <summary>A straight segment between two points.</summary>
+    ''' <summary>A straight segment between two points (copies of them).</summary>
     Public Class Line
+        Inherits SinglePartCurve
         Implements ILine
-        Public Property FromPoint As IPoint Implements ILine.FromPoint
-        Public Property ToPoint As IPoint Implements ILine.ToPoint
-        Public ReadOnly Property Length As Double Implements ILine.Length
+        Public Sub PutCoords(fromPoint As IPoint, toPoint As IPoint) Implements ILine.PutCoords
+            Pts.Clear()
+            Pts.Add(Vtx.Copy(fromPoint)) : Pts.Add(Vtx.Copy(toPoint))
+        End Sub
+        Public Overrides ReadOnly Property GeometryType As esriGeometryType
             Get
-                If FromPoint Is Nothing OrElse ToPoint Is Nothing Then Return 0
-                Return Math.Sqrt((ToPoint.X - FromPoint.X) ^ 2 + (ToPoint.Y - FromPoint.Y) ^ 2)
+                Return esriGeometryType.esriGeometryLine
             End Get
         End Property
-        Public Sub PutCoords(fromPoint As IPoint, toPoint As IPoint) Implements ILine.PutCoords
-            Me.FromPoint = fromPoint : Me.ToPoint = toPoint
-        End Sub
     End Class
 End Namespace

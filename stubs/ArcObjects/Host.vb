@@ -110,12 +110,8 @@ Namespace ESRI.ArcGIS.Carto
         Sub PartialRefresh(phase As esriViewDrawPhase, data As Object, envelope As IEnvelope)
     End Interface
     Public Interface IPageLayout
-        ReadOnly Property Page As Object
+        ReadOnly Property Page As IPage
     End Interface
-    Public Class PageLayout
-        Implements IPageLayout
-        Public ReadOnly Property Page As Object Implements IPageLayout.Page
-    End Class
     Public Enum esriViewDrawPhase
         esriViewNone = 0
         esriViewBackground = 1
@@ -127,15 +123,101 @@ Namespace ESRI.ArcGIS.Carto
     End Enum
 
     ''' <summary>
-    ''' The map: its layers in drawing order (first on top) and the visible extent; its screen
-    ''' display maps the host's view pixels to map units. Adding or deleting a layer raises
-    ''' ItemAdded or ItemDeleted with the layer.
+    ''' A view the host draws: its graphics (see GraphicsContainer), its screen display, which maps
+    ''' the host's view pixels to the view's units, and the extent shown. Refreshing drops what was
+    ''' drawn straight onto the display and raises Invalidated.
     ''' </summary>
-    Public Class Map
-        Implements IMap, IActiveView, IGraphicsLayer, IActiveViewEvents_Event, IMapEvents_Event
-        Private ReadOnly m_layers As New List(Of ILayer)
+    Public MustInherit Class ActiveView
+        Inherits GraphicsContainer
+        Implements IActiveView
         ''' <summary>Raised when the view must be drawn again.</summary>
         Public Event Invalidated As EventHandler
+        Public ReadOnly Property ScreenDisplay As IScreenDisplay = New ScreenDisplay() Implements IActiveView.ScreenDisplay
+        Public Property Extent As IEnvelope Implements IActiveView.Extent
+            Get
+                Return ScreenDisplay.DisplayTransformation.VisibleBounds
+            End Get
+            Set(value As IEnvelope)
+                ScreenDisplay.DisplayTransformation.VisibleBounds = value
+            End Set
+        End Property
+        Public Sub Refresh() Implements IActiveView.Refresh
+            CType(ScreenDisplay, ScreenDisplay).Drawings.Clear()
+            RaiseEvent Invalidated(Me, EventArgs.Empty)
+        End Sub
+        Public Sub PartialRefresh(phase As esriViewDrawPhase, data As Object, envelope As IEnvelope) Implements IActiveView.PartialRefresh
+            Refresh()
+        End Sub
+    End Class
+
+    ''' <summary>The page layout: its graphics, its page, and the frame of each map it is asked for.</summary>
+    Public Class PageLayout
+        Inherits ActiveView
+        Implements IPageLayout
+        Private ReadOnly m_frames As New Dictionary(Of IMap, MapFrame)
+        Public ReadOnly Property Page As IPage = New Page() Implements IPageLayout.Page
+        ''' <summary>The map frame showing a map (the frame object); Nothing for anything else.</summary>
+        Public Overrides Function FindFrame(frameObject As Object) As IFrameElement
+            Dim pMap = TryCast(frameObject, IMap)
+            If pMap Is Nothing Then Return Nothing
+            If Not m_frames.ContainsKey(pMap) Then m_frames(pMap) = New MapFrame(pMap)
+            Return m_frames(pMap)
+        End Function
+    End Class
+    ''' <summary>The layout's page, measured in inches (ArcMap's default page unit).</summary>
+    Public Class Page
+        Implements IPage
+        Public Property Units As ESRI.ArcGIS.esriSystem.esriUnits = ESRI.ArcGIS.esriSystem.esriUnits.esriInches Implements IPage.Units
+    End Class
+    ''' <summary>
+    ''' The frame of a map on the layout. Its scale is the map's: the map units (metres, or the
+    ''' projected system's unit) across the view over the view's width on a 96 dpi screen.
+    ''' </summary>
+    Public Class MapFrame
+        Implements IMapFrame
+        Private ReadOnly m_map As IMap
+        Public Sub New(map As IMap)
+            m_map = map
+        End Sub
+        Public Property MapScale As Double Implements IMapFrame.MapScale
+            Get
+                Dim pView = TryCast(m_map, IActiveView)
+                If pView Is Nothing OrElse pView.Extent Is Nothing Then Return 0
+                Return pView.Extent.Width * MetersPerUnit() / ScreenWidthMeters(pView)
+            End Get
+            Set(value As Double)
+                Dim pView = TryCast(m_map, IActiveView)
+                Dim e As IEnvelope = pView.Extent
+                If e Is Nothing OrElse value <= 0 OrElse MapScale <= 0 Then Return
+                Dim f As Double = value / MapScale
+                e.Expand(f, f, True)
+                pView.Extent = e
+            End Set
+        End Property
+        Private Function MetersPerUnit() As Double
+            Try
+                Dim pcs As Object = TryCast(m_map.SpatialReference, IProjectedCoordinateSystem)
+                If pcs IsNot Nothing Then Return CDbl(pcs.CoordinateUnit.MetersPerUnit)
+            Catch ex As Exception
+            End Try
+            Return 1
+        End Function
+        Private Shared Function ScreenWidthMeters(pView As IActiveView) As Double
+            Dim t = TryCast(pView.ScreenDisplay.DisplayTransformation, DisplayTransformation)
+            Dim pixels As Double = If(t Is Nothing, 800, Math.Max(1, t.DeviceFrame.Width))
+            Return pixels / 96 * 0.0254
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The map: its layers in drawing order (first on top), its graphics and the visible extent.
+    ''' It is its own basic graphics layer. Adding or deleting a layer raises ItemAdded or
+    ''' ItemDeleted with the layer.
+    ''' </summary>
+    Public Class Map
+        Inherits ActiveView
+        Implements IMap, IGraphicsLayer, IActiveViewEvents_Event, IMapEvents_Event
+        Private ReadOnly m_layers As New List(Of ILayer)
         Public Event ItemAdded As IActiveViewEvents_ItemAddedEventHandler Implements IActiveViewEvents_Event.ItemAdded
         Public Event ItemDeleted As IActiveViewEvents_ItemDeletedEventHandler Implements IActiveViewEvents_Event.ItemDeleted
         Public Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler Implements IActiveViewEvents_Event.ContentsChanged
@@ -145,7 +227,6 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
         Public Property Name As String = "Layers" Implements IMap.Name
         Public Property SpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference Implements IMap.SpatialReference
-        Public ReadOnly Property ScreenDisplay As IScreenDisplay = New ScreenDisplay() Implements IActiveView.ScreenDisplay
 
         Public ReadOnly Property LayerCount As Integer Implements IMap.LayerCount
             Get
@@ -182,20 +263,6 @@ Namespace ESRI.ArcGIS.Carto
                 Return Me
             End Get
         End Property
-        Public Property Extent As IEnvelope Implements IActiveView.Extent
-            Get
-                Return ScreenDisplay.DisplayTransformation.VisibleBounds
-            End Get
-            Set(value As IEnvelope)
-                ScreenDisplay.DisplayTransformation.VisibleBounds = value
-            End Set
-        End Property
-        Public Sub Refresh() Implements IActiveView.Refresh
-            RaiseEvent Invalidated(Me, EventArgs.Empty)
-        End Sub
-        Public Sub PartialRefresh(phase As esriViewDrawPhase, data As Object, envelope As IEnvelope) Implements IActiveView.PartialRefresh
-            Refresh()
-        End Sub
     End Class
 
     Public Class EnumLayer
@@ -233,27 +300,59 @@ Namespace ESRI.ArcGIS.Carto
 End Namespace
 
 Namespace ESRI.ArcGIS.Display
+    ''' <summary>The view's display. (The drawing members belong to IDisplay in ArcObjects.)</summary>
     Public Interface IScreenDisplay
+        Inherits IDisplay
         ReadOnly Property hDC As Integer
         ReadOnly Property ActiveCache As Short
         ReadOnly Property DisplayTransformation As IDisplayTransformation
         Sub StartDrawing(hDC As Integer, cacheID As Short)
         Sub FinishDrawing()
+        Sub SetSymbol(Symbol As ISymbol)
+        Sub DrawPoint(Geometry As IGeometry)
+        Sub DrawPolyline(Geometry As IGeometry)
+        Sub DrawPolygon(Geometry As IGeometry)
     End Interface
     Public Interface IDisplayTransformation
         Property VisibleBounds As IEnvelope
         Function ToMapPoint(X As Integer, Y As Integer) As IPoint
         Sub FromMapPoint(mapPoint As IPoint, ByRef X As Integer, ByRef Y As Integer)
     End Interface
-    ''' <summary>The view's display: its size in pixels and the map extent shown in it.</summary>
+    ''' <summary>
+    ''' The view's display: its transformation (size in pixels, extent shown) and what is drawn
+    ''' straight onto it. Each Draw call adds its shape, with the symbol last set, to Drawings and
+    ''' raises Drawn; the host draws them over the view. StartDrawing begins a new set (the last
+    ''' set is dropped), and a refresh of the view drops them too.
+    ''' </summary>
     Public Class ScreenDisplay
         Implements IScreenDisplay
+        Private m_symbol As ISymbol
         Public ReadOnly Property DisplayTransformation As IDisplayTransformation = New DisplayTransformation() Implements IScreenDisplay.DisplayTransformation
         Public ReadOnly Property hDC As Integer Implements IScreenDisplay.hDC
         Public ReadOnly Property ActiveCache As Short Implements IScreenDisplay.ActiveCache
+        Public ReadOnly Property Drawings As New List(Of KeyValuePair(Of ISymbol, IGeometry))
+        Public Event Drawn As EventHandler
         Public Sub StartDrawing(hDC As Integer, cacheID As Short) Implements IScreenDisplay.StartDrawing
+            Drawings.Clear()
         End Sub
         Public Sub FinishDrawing() Implements IScreenDisplay.FinishDrawing
+            RaiseEvent Drawn(Me, EventArgs.Empty)
+        End Sub
+        Public Sub SetSymbol(Symbol As ISymbol) Implements IScreenDisplay.SetSymbol
+            m_symbol = Symbol
+        End Sub
+        Public Sub DrawPoint(Geometry As IGeometry) Implements IScreenDisplay.DrawPoint
+            Draw(Geometry)
+        End Sub
+        Public Sub DrawPolyline(Geometry As IGeometry) Implements IScreenDisplay.DrawPolyline
+            Draw(Geometry)
+        End Sub
+        Public Sub DrawPolygon(Geometry As IGeometry) Implements IScreenDisplay.DrawPolygon
+            Draw(Geometry)
+        End Sub
+        Private Sub Draw(geometry As IGeometry)
+            Drawings.Add(New KeyValuePair(Of ISymbol, IGeometry)(m_symbol, geometry))
+            RaiseEvent Drawn(Me, EventArgs.Empty)
         End Sub
     End Class
     ''' <summary>Pixels to map units: the visible bounds fill the device frame, keeping the aspect.</summary>

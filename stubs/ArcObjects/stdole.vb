@@ -1,33 +1,20 @@
-' Stand-in for ESRI ArcObjects, namespace ESRI.ArcGIS.stdole: only the types and members that the
-' project calls, written from its callers (see the README).
-
-Imports ESRI.ArcGIS.ADF.BaseClasses
-Imports ESRI.ArcGIS.ADF.CATIDs
-Imports ESRI.ArcGIS.ArcMapUI
-Imports ESRI.ArcGIS.Carto
-Imports ESRI.ArcGIS.Catalog
-Imports ESRI.ArcGIS.CatalogUI
-Imports ESRI.ArcGIS.DataSourcesFile
-Imports ESRI.ArcGIS.DataSourcesRaster
-Imports ESRI.ArcGIS.Display
-Imports ESRI.ArcGIS.Editor
-Imports ESRI.ArcGIS.Framework
-Imports ESRI.ArcGIS.GeoAnalyst
-Imports ESRI.ArcGIS.Geodatabase
-Imports ESRI.ArcGIS.Geometry
-Imports ESRI.ArcGIS.Geoprocessing
-Imports ESRI.ArcGIS.SystemUI
-Imports ESRI.ArcGIS.esriSystem
-
+' Stand-in for the OLE types (namespace stdole) that the project calls: the font that text and
+' character marker symbols take, written from its callers (see the README).
 Namespace stdole
     Public Interface IFontDisp
-        Property Name(ParamArray args() As Object) As Object
-        Property Bold(ParamArray args() As Object) As Object
-        Property Italic(ParamArray args() As Object) As Object
-        Property Underline(ParamArray args() As Object) As Object
+        Property Name As String
+        Property Bold As Boolean
+        Property Italic As Boolean
+        Property Underline As Boolean
     End Interface
     Public Interface IUnknown
     End Interface
+    ''' <summary>A font by name and style; the symbol that holds it gives the size.</summary>
     Public Class StdFont
+        Implements IFontDisp
+        Public Property Name As String = "Arial" Implements IFontDisp.Name
+        Public Property Bold As Boolean Implements IFontDisp.Bold
+        Public Property Italic As Boolean Implements IFontDisp.Italic
+        Public Property Underline As Boolean Implements IFontDisp.Underline
     End Class
 End Namespace
