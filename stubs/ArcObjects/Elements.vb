@@ -41,22 +41,62 @@ Namespace ESRI.ArcGIS.Carto
     Public Class LineElementClass
         Inherits ElementBase
         Implements ILineElement
+        Private m_symbol As ILineSymbol
+        ''' <summary>As in ArcObjects, the element keeps a copy of the symbol it is given.</summary>
         Public Property Symbol As ILineSymbol Implements ILineElement.Symbol
+            Get
+                Return m_symbol
+            End Get
+            Set(value As ILineSymbol)
+                Dim c = TryCast(value, IClone)
+                m_symbol = If(c Is Nothing, value, CType(c.Clone(), ILineSymbol))
+            End Set
+        End Property
     End Class
     Public Class MarkerElementClass
         Inherits ElementBase
         Implements IMarkerElement
+        Private m_symbol As IMarkerSymbol
+        ''' <summary>As in ArcObjects, the element keeps a copy of the symbol it is given.</summary>
         Public Property Symbol As IMarkerSymbol Implements IMarkerElement.Symbol
+            Get
+                Return m_symbol
+            End Get
+            Set(value As IMarkerSymbol)
+                Dim c = TryCast(value, IClone)
+                m_symbol = If(c Is Nothing, value, CType(c.Clone(), IMarkerSymbol))
+            End Set
+        End Property
     End Class
     Public Class PolygonElementClass
         Inherits ElementBase
         Implements IFillShapeElement
+        Private m_symbol As IFillSymbol
+        ''' <summary>As in ArcObjects, the element keeps a copy of the symbol it is given.</summary>
         Public Property Symbol As IFillSymbol Implements IFillShapeElement.Symbol
+            Get
+                Return m_symbol
+            End Get
+            Set(value As IFillSymbol)
+                Dim c = TryCast(value, IClone)
+                m_symbol = If(c Is Nothing, value, CType(c.Clone(), IFillSymbol))
+            End Set
+        End Property
     End Class
     Public Class TextElementClass
         Inherits ElementBase
         Implements ITextElement
+        Private m_symbol As ITextSymbol
+        ''' <summary>As in ArcObjects, the element keeps a copy of the symbol it is given.</summary>
         Public Property Symbol As ITextSymbol Implements ITextElement.Symbol
+            Get
+                Return m_symbol
+            End Get
+            Set(value As ITextSymbol)
+                Dim c = TryCast(value, IClone)
+                m_symbol = If(c Is Nothing, value, CType(c.Clone(), ITextSymbol))
+            End Set
+        End Property
         Public Property [Text] As String = "" Implements ITextElement.Text
     End Class
 

@@ -314,6 +314,7 @@ Namespace ESRI.ArcGIS.Display
         Sub DrawPolygon(Geometry As IGeometry)
     End Interface
     Public Interface IDisplayTransformation
+        Inherits ITransformation
         Property VisibleBounds As IEnvelope
         Function ToMapPoint(X As Integer, Y As Integer) As IPoint
         Sub FromMapPoint(mapPoint As IPoint, ByRef X As Integer, ByRef Y As Integer)
