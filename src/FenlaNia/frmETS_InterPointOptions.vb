@@ -58,22 +58,6 @@ Public Class frmETS_InterPointOptions
     End Sub
 
     ''' <summary>
-    ''' Fills a combo with names and selects the first one the test accepts, or the first entry
-    ''' when none does.
-    ''' </summary>
-    Private Sub FillCombo(ByVal combo As System.Windows.Forms.ComboBox, ByVal names() As String, ByVal isCurrent As Func(Of String, Boolean))
-        combo.Items.Clear()
-        combo.Items.AddRange(names)
-        combo.SelectedIndex = 0
-        For i As Integer = 0 To names.Length - 1
-            If isCurrent(names(i)) Then
-                combo.SelectedIndex = i
-                Exit For
-            End If
-        Next
-    End Sub
-
-    ''' <summary>
     ''' With colours by feature the marker fill comes from each crossed feature, so the own fill
     ''' colour is not used.
     ''' </summary>

@@ -74,22 +74,6 @@ Public Class frmETS_ProfileOptions
     End Sub
 
     ''' <summary>
-    ''' Fills a combo with style names and selects the first one the test accepts, or the first
-    ''' entry when none does.
-    ''' </summary>
-    Private Sub FillCombo(ByVal combo As System.Windows.Forms.ComboBox, ByVal names() As String, ByVal isCurrent As Func(Of String, Boolean))
-        combo.Items.Clear()
-        combo.Items.AddRange(names)
-        combo.SelectedIndex = 0
-        For i As Integer = 0 To names.Length - 1
-            If isCurrent(names(i)) Then
-                combo.SelectedIndex = i
-                Exit For
-            End If
-        Next
-    End Sub
-
-    ''' <summary>
     ''' Only the controls that the chosen fill type uses are enabled: colours for solid, hatch and
     ''' gradient fills, the second colour and hatch pattern for hatch, the direction for gradient.
     ''' </summary>
