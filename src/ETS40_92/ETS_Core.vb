@@ -14,8 +14,8 @@ Namespace ETS40_92
 ''' the reason in msg, which the callers append to their error message and log entry.
 ''' </summary>
 ''' <remarks>
-''' No member computes yet: each one reports that it gave no result. The computing is added
-''' member by member.
+''' The raster surface members compute on the grid (Grid helpers at the end). A member not
+''' written yet reports that it gave no result.
 ''' </remarks>
 Public Class ETS_Core
     Implements _ETS_Core
@@ -30,71 +30,146 @@ Public Class ETS_Core
 
 #Region "Raster surface analysis"
 
+    ''' <summary>Slope of each cell (Horn's 3x3 method): in degrees, or in percent rise when percent is True.</summary>
     Public Function SlopeRaster(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                ByVal degrees As Boolean, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("SlopeRaster")
-        Return Nothing
+                                ByVal percent As Boolean, ByRef msg As String) As IRasterDataset2
+        Return Neighbourhood(raster, path, name, format, msg, _
+            Function(z, L)
+                Dim rise As Double = Math.Sqrt(DzDx(z, L) ^ 2 + DzDy(z, L) ^ 2)
+                Return If(percent, rise * 100, Math.Atan(rise) * 180 / Math.PI)
+            End Function)
     End Function
 
+    ''' <summary>Compass direction (degrees clockwise from north) each cell faces downhill; -1 where flat.</summary>
     Public Function AspectRaster(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                  ByRef msg As String) As IRasterDataset2
-        msg = NoResult("AspectRaster")
-        Return Nothing
+        Return Neighbourhood(raster, path, name, format, msg, Function(z, L) Aspect(DzDx(z, L), DzDy(z, L)))
     End Function
 
+    ''' <summary>
+    ''' Illumination, 0 to 255, of each cell by a light at azimuth (degrees clockwise from north) and
+    ''' altitude (degrees above the horizon).
+    ''' </summary>
     Public Function HillshadeRaster(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                     ByVal azimuth As Double, ByVal altitude As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("HillshadeRaster")
-        Return Nothing
+        Dim zenith As Double = (90 - altitude) * Math.PI / 180
+        Dim sun As Double = ((450 - azimuth) Mod 360) * Math.PI / 180
+        Return Neighbourhood(raster, path, name, format, msg, _
+            Function(z, L)
+                Dim dx As Double = DzDx(z, L), dy As Double = DzDy(z, L)
+                Dim slope As Double = Math.Atan(Math.Sqrt(dx * dx + dy * dy))
+                Dim shade As Double = 255 * (Math.Cos(zenith) * Math.Cos(slope) + Math.Sin(zenith) * Math.Sin(slope) * Math.Cos(sun - Math.Atan2(dy, -dx)))
+                Return Math.Round(Math.Max(0, shade))
+            End Function, rstPixelType.PT_UCHAR)
     End Function
 
+    ''' <summary>Curvature across the slope (see Curvature): positive where the surface is convex sideways.</summary>
     Public Function PlanCurvature(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                   ByRef msg As String) As IRasterDataset2
-        msg = NoResult("PlanCurvature")
-        Return Nothing
+        Return Neighbourhood(raster, path, name, format, msg, Function(z, L) Curvature(z, L, "plan"))
     End Function
 
+    ''' <summary>Curvature down the slope (see Curvature): negative where it is upwardly convex.</summary>
     Public Function ProfileCurvature(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                      ByRef msg As String) As IRasterDataset2
-        msg = NoResult("ProfileCurvature")
-        Return Nothing
+        Return Neighbourhood(raster, path, name, format, msg, Function(z, L) Curvature(z, L, "profile"))
     End Function
 
+    ''' <summary>Curvature of the surface (see Curvature): positive upwardly convex, negative concave.</summary>
     Public Function GeneralCurvature(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                      ByRef msg As String) As IRasterDataset2
-        msg = NoResult("GeneralCurvature")
-        Return Nothing
+        Return Neighbourhood(raster, path, name, format, msg, Function(z, L) Curvature(z, L, "general"))
     End Function
 
+    ''' <summary>The surface turned upside down within its own range: max + min - z, so peaks become pits.</summary>
     Public Function InvertRaster(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                  ByRef msg As String) As IRasterDataset2 Implements _ETS_Core.InvertRaster
-        msg = NoResult("InvertRaster")
-        Return Nothing
+        Dim g As Grid = ReadGrid(raster, msg)
+        If g Is Nothing Then Return Nothing
+        Dim data = g.Cells.Cast(Of Double)().Where(Function(v) Not Double.IsNaN(v)).DefaultIfEmpty(0).ToList()
+        Return WriteGrid(g, g.Map(Function(r, c) data.Max() + data.Min() - g.Cells(r, c)), path, name, format, msg)
     End Function
 
+    ''' <summary>
+    ''' Each cell becomes the mean of the data cells of its 3x3 window. With the first of the tool's
+    ''' two options (restrict to minimum and maximum) a cell that is the highest or the lowest of
+    ''' its window keeps its value, so peaks and pits stay.
+    ''' </summary>
     Public Function SmoothRaster(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                  ByVal smoothOption As String, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("SmoothRaster")
-        Return Nothing
+        Dim restrict As Boolean = smoothOption = StringTable.GetString(40986)
+        Return Focal(raster, path, name, format, 3, msg, _
+            Function(centre, window) If(restrict AndAlso (centre = window.Max() OrElse centre = window.Min()), centre, window.Average()))
     End Function
 
+    ''' <summary>
+    ''' Smooths the boundaries between zones: a cell whose eight neighbours hold one other value five
+    ''' or more times takes that value, so isolated cells and ragged edges go.
+    ''' </summary>
     Public Function CleanBoundaries(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                     ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CleanBoundaries")
-        Return Nothing
+        Return Focal(raster, path, name, format, 3, msg, _
+            Function(centre, window)
+                Dim top = window.GroupBy(Function(v) v).OrderByDescending(Function(k) k.Count()).First()
+                Return If(top.Key <> centre AndAlso top.Count() >= 5, top.Key, centre)
+            End Function)
     End Function
 
+    ''' <summary>
+    ''' A statistic of the data cells in the windowSize x windowSize window around each cell.
+    ''' statistic is one of the tool's ten codes, in its order: mean, majority, maximum, median,
+    ''' minimum, standard deviation, minority, range, sum, variety (the first and the sixth give
+    ''' fractions: the tool makes an integer input floating point for those two). sortOrder settles
+    ''' ties (the tool's first code low, its second high): the lower or higher value wins for
+    ''' majority and minority, and the lower or higher middle value is the median of an even count.
+    ''' </summary>
     Public Function FocalStatistics(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
                                     ByVal statistic As String, ByVal sortOrder As String, ByVal windowSize As Short, _
                                     ByRef msg As String) As IRasterDataset2
-        msg = NoResult("FocalStatistics")
-        Return Nothing
+        Dim codes As Integer() = {42480, 42489, 42496, 42503, 42510, 42521, 42528, 42541, 42556, 42573}
+        Dim kind As Integer = Array.FindIndex(codes, Function(k) String.Equals(StringTable.GetString(k), statistic, StringComparison.OrdinalIgnoreCase))
+        If kind < 0 Then msg = " ETS_Core.FocalStatistics: unknown statistic " & statistic : Return Nothing
+        Dim high As Boolean = sortOrder = StringTable.GetString(42673)
+        Return Focal(raster, path, name, format, Math.Max(3, windowSize Or 1), msg, _
+            Function(centre, window)
+                Dim sorted = window.OrderBy(Function(v) v).ToList()
+                Dim counts = sorted.GroupBy(Function(v) v).ToList()
+                If high Then counts.Reverse()
+                Select Case kind
+                    Case 0 : Return window.Average()
+                    Case 1 : Return counts.OrderByDescending(Function(k) k.Count()).First().Key
+                    Case 2 : Return sorted.Last()
+                    Case 3 : Return sorted(If(high, sorted.Count \ 2, (sorted.Count - 1) \ 2))
+                    Case 4 : Return sorted.First()
+                    Case 5 : Return Math.Sqrt(window.Sum(Function(v) (v - window.Average()) ^ 2) / window.Count)
+                    Case 6 : Return counts.OrderBy(Function(k) k.Count()).First().Key
+                    Case 7 : Return sorted.Last() - sorted.First()
+                    Case 8 : Return window.Sum()
+                    Case Else : Return counts.Count
+                End Select
+            End Function)
     End Function
 
+    ''' <summary>
+    ''' The volume of each cell against the level given (the tool's number): the cell's area times
+    ''' its height above the level for the tool's first option, below it for the second, and the
+    ''' signed difference (above positive) for the third. msg gives the total volume.
+    ''' </summary>
     Public Function VolumeOfRaster(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                   ByVal volumeOption As String, ByVal buffer As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("VolumeOfRaster")
-        Return Nothing
+                                   ByVal volumeOption As String, ByVal level As Double, ByRef msg As String) As IRasterDataset2
+        Dim g As Grid = ReadGrid(raster, msg)
+        If g Is Nothing Then Return Nothing
+        Dim kind As Integer = Array.FindIndex({41851, 41862, 41873}, Function(k) String.Equals(StringTable.GetString(k), volumeOption, StringComparison.OrdinalIgnoreCase))
+        Dim area As Double = g.CellSize * g.CellSize, total As Double
+        Dim cells = g.Map(Function(r, c)
+                              Dim d As Double = g.Cells(r, c) - level
+                              Dim v As Double = area * If(kind = 0, Math.Max(d, 0), If(kind = 1, Math.Max(-d, 0), d))
+                              If Not Double.IsNaN(v) Then total += v
+                              Return v
+                          End Function)
+        Dim result As IRasterDataset2 = WriteGrid(g, cells, path, name, format, msg)
+        If result IsNot Nothing Then msg = " " & total.ToString(Globalization.CultureInfo.InvariantCulture)
+        Return result
     End Function
 
     Public Function CutFillRaster(ByVal polygons As IFeatureClass, ByVal raster As IRaster, ByVal path As String, ByVal name As String, _
@@ -115,19 +190,45 @@ Public Class ETS_Core
 
 #Region "Raster creation, distance and allocation"
 
+    ''' <summary>
+    ''' A raster over the extent (whole cells of cellSize from its lower left corner), every cell at
+    ''' the constant: integer cells (the constant rounded) when pixelType is the tool's second code,
+    ''' floating point otherwise.
+    ''' </summary>
     Public Function CreateConstantRaster(ByVal path As String, ByVal name As String, ByVal format As String, ByVal extent As IEnvelope, _
                                          ByVal spatialReference As ISpatialReference, ByVal pixelType As String, _
                                          ByVal constant As Double, ByVal cellSize As Single, ByRef msg As String) As IRasterDataset2 _
                                          Implements _ETS_Core.CreateConstantRaster
-        msg = NoResult("CreateConstantRaster")
-        Return Nothing
+        Dim isInteger As Boolean = String.Equals(pixelType, StringTable.GetString(40525), StringComparison.OrdinalIgnoreCase)
+        Dim g As Grid = Grid.Over(extent, cellSize, spatialReference, msg)
+        If g Is Nothing Then Return Nothing
+        Return WriteGrid(g, g.Map(Function(r, c) If(isInteger, Math.Round(constant), constant)), path, name, format, msg, _
+                         If(isInteger, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT))
     End Function
 
+    ''' <summary>
+    ''' A random surface over the extent (cells of size distance), values from 0 to 1: pointCount
+    ''' points at random places with random values, and each cell their inverse distance weighted
+    ''' (power 2) mean; with no points each cell is random on its own. A fixedPointCount above zero
+    ''' seeds the generator, so the same number gives the same raster again.
+    ''' </summary>
     Public Function CreateRandomRaster(ByVal path As String, ByVal name As String, ByVal format As String, ByVal extent As IEnvelope, _
                                        ByVal spatialReference As ISpatialReference, ByVal distance As Double, _
                                        ByVal pointCount As Integer, ByVal fixedPointCount As Integer, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CreateRandomRaster")
-        Return Nothing
+        Dim g As Grid = Grid.Over(extent, distance, spatialReference, msg)
+        If g Is Nothing Then Return Nothing
+        Dim rnd As Random = If(fixedPointCount > 0, New Random(fixedPointCount), New Random())
+        Dim pts = Enumerable.Range(0, Math.Max(0, pointCount)).Select(Function(i) New Double() {g.Cols * rnd.NextDouble(), g.Rows * rnd.NextDouble(), rnd.NextDouble()}).ToList()
+        Return WriteGrid(g, g.Map(Function(r, c)
+                                      If pts.Count = 0 Then Return rnd.NextDouble()
+                                      Dim sw As Double, swz As Double
+                                      For Each p In pts
+                                          Dim d2 As Double = (p(0) - c - 0.5) ^ 2 + (p(1) - r - 0.5) ^ 2
+                                          If d2 < 0.000000000001 Then Return p(2)
+                                          sw += 1 / d2 : swz += p(2) / d2
+                                      Next
+                                      Return swz / sw
+                                  End Function), path, name, format, msg)
     End Function
 
     Public Function FeaturesToRaster(ByVal features As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
@@ -214,11 +315,23 @@ Public Class ETS_Core
 
 #Region "Raster clip and erase"
 
+    ''' <summary>The cells of the raster whose centres lie inside the envelope, as a new raster.</summary>
     Public Function ClipRasterWithEnvelope(ByVal raster As IRaster, ByVal envelope As IEnvelope, ByVal path As String, ByVal name As String, _
                                            ByVal format As String, ByRef msg As String) As IRasterDataset2 _
                                            Implements _ETS_Core.ClipRasterWithEnvelope
-        msg = NoResult("ClipRasterWithEnvelope")
-        Return Nothing
+        Dim g As Grid = ReadGrid(raster, msg)
+        If g Is Nothing Then Return Nothing
+        If envelope Is Nothing OrElse envelope.IsEmpty Then msg = " ETS_Core.ClipRasterWithEnvelope: no envelope" : Return Nothing
+        Dim top As Double = g.LLY + g.Rows * g.CellSize
+        Dim c0 As Integer = Math.Max(0, CInt(Math.Ceiling((envelope.XMin - g.LLX) / g.CellSize - 0.5)))
+        Dim c1 As Integer = Math.Min(g.Cols - 1, CInt(Math.Floor((envelope.XMax - g.LLX) / g.CellSize - 0.5)))
+        Dim r0 As Integer = Math.Max(0, CInt(Math.Ceiling((top - envelope.YMax) / g.CellSize - 0.5)))
+        Dim r1 As Integer = Math.Min(g.Rows - 1, CInt(Math.Floor((top - envelope.YMin) / g.CellSize - 0.5)))
+        If c1 < c0 OrElse r1 < r0 Then msg = " ETS_Core.ClipRasterWithEnvelope: the envelope holds no cell of the raster" : Return Nothing
+        Dim clip As New Grid With {.CellSize = g.CellSize, .SpatialReference = g.SpatialReference, _
+                                   .LLX = g.LLX + c0 * g.CellSize, .LLY = g.LLY + (g.Rows - 1 - r1) * g.CellSize}
+        ReDim clip.Cells(r1 - r0, c1 - c0)
+        Return WriteGrid(clip, clip.Map(Function(r, c) g.Cells(r + r0, c + c0)), path, name, format, msg)
     End Function
 
     Public Function ClipRasterWithFeatures(ByVal raster As IRaster, ByVal polygons As IFeatureClass, ByVal path As String, ByVal name As String, _
@@ -440,6 +553,167 @@ Public Class ETS_Core
         pointFeatures = Nothing
         msg = NoResult("SplitPolylinesZBySlope")
         Return Nothing
+    End Function
+
+#End Region
+
+
+#Region "Grid helpers"
+
+    ''' <summary>The no-data value of the rasters the members write.</summary>
+    Private Const NoDataOut As Double = -3.4028234663852886E+38
+
+    ''' <summary>
+    ''' A raster's cells as [row, column], rows from north to south, no-data as NaN, with the lower
+    ''' left corner, the cell size and the spatial reference of the grid.
+    ''' </summary>
+    Private Class Grid
+        Public Cells As Double(,)
+        Public LLX, LLY, CellSize As Double
+        Public SpatialReference As ISpatialReference
+        Public ReadOnly Property Rows As Integer
+            Get
+                Return Cells.GetLength(0)
+            End Get
+        End Property
+        Public ReadOnly Property Cols As Integer
+            Get
+                Return Cells.GetLength(1)
+            End Get
+        End Property
+        ''' <summary>New cells of the same size, each given by f(row, column).</summary>
+        Public Function Map(ByVal f As Func(Of Integer, Integer, Double)) As Double(,)
+            Dim result(Rows - 1, Cols - 1) As Double
+            For r As Integer = 0 To Rows - 1
+                For c As Integer = 0 To Cols - 1
+                    result(r, c) = f(r, c)
+                Next
+            Next
+            Return result
+        End Function
+        ''' <summary>An empty grid of whole cells over an extent, from its lower left corner.</summary>
+        Public Shared Function Over(ByVal extent As IEnvelope, ByVal cellSize As Double, ByVal sr As ISpatialReference, ByRef msg As String) As Grid
+            If extent Is Nothing OrElse extent.IsEmpty OrElse cellSize <= 0 Then msg = " ETS_Core: an extent and a cell size above zero are needed" : Return Nothing
+            Dim g As New Grid With {.LLX = extent.XMin, .LLY = extent.YMin, .CellSize = cellSize, .SpatialReference = sr}
+            ReDim g.Cells(Math.Max(1, CInt(Math.Ceiling(extent.Height / cellSize - 0.000001))) - 1, Math.Max(1, CInt(Math.Ceiling(extent.Width / cellSize - 0.000001))) - 1)
+            Return g
+        End Function
+    End Class
+
+    Private Shared Function NewPnt(ByVal x As Double, ByVal y As Double) As IPnt
+        Dim p As IPnt = New Pnt
+        p.SetCoords(x, y)
+        Return p
+    End Function
+
+    ''' <summary>Reads band 0 of a raster whole; Nothing (the reason in msg) when there is no raster.</summary>
+    Private Shared Function ReadGrid(ByVal raster As IRaster, ByRef msg As String) As Grid
+        If raster Is Nothing Then msg = " ETS_Core: no input raster" : Return Nothing
+        Dim props As IRasterProps = raster
+        Dim block As IPixelBlock = raster.CreatePixelBlock(NewPnt(props.Width, props.Height))
+        raster.Read(NewPnt(0, 0), block)
+        Dim noData As Double = CDbl(CType(props.NoDataValue, Array).GetValue(0))
+        Dim g As New Grid With {.LLX = props.Extent.XMin, .LLY = props.Extent.YMin, .CellSize = props.MeanCellSize.X, .SpatialReference = props.SpatialReference}
+        ReDim g.Cells(props.Height - 1, props.Width - 1)
+        g.Cells = g.Map(Function(r, c)
+                            Dim v As Object = block.GetVal(0, c, r)
+                            Return If(v Is Nothing OrElse CDbl(v) = noData, Double.NaN, CDbl(v))
+                        End Function)
+        Return g
+    End Function
+
+    ''' <summary>
+    ''' Writes cells (NaN for no-data) on the grid of g as the new raster dataset path\name in the
+    ''' format given; Nothing, with the reason in msg, when it can't be created (it exists already).
+    ''' </summary>
+    Private Shared Function WriteGrid(ByVal g As Grid, ByVal cells As Double(,), ByVal path As String, ByVal name As String, ByVal format As String, _
+                                      ByRef msg As String, Optional ByVal pixelType As rstPixelType = rstPixelType.PT_FLOAT) As IRasterDataset2
+        Dim origin As IPoint = New ESRI.ArcGIS.Geometry.Point
+        origin.PutCoords(g.LLX, g.LLY)
+        Dim ds As IRasterDataset2 = RasterOperations.ETG_CreateRasterDataset(path, name, format, origin, cells.GetLength(1), cells.GetLength(0), _
+                                                                             g.CellSize, pixelType, g.SpatialReference, True)
+        If ds Is Nothing Then msg = " ETS_Core: the raster " & path & "\" & name & " could not be created" : Return Nothing
+        Dim pixels As IRawPixels = RasterOperations.ETG_GetRawPixels(ds, 0)
+        CType(pixels, IRasterProps).NoDataValue = NoDataOut
+        Dim block As IPixelBlock3 = pixels.CreatePixelBlock(NewPnt(cells.GetLength(1), cells.GetLength(0)))
+        Dim data As Array = block.PixelData(0)
+        For r As Integer = 0 To cells.GetLength(0) - 1
+            For c As Integer = 0 To cells.GetLength(1) - 1
+                data.SetValue(If(Double.IsNaN(cells(r, c)), NoDataOut, cells(r, c)), c, r)
+            Next
+        Next
+        block.PixelData(0) = data
+        pixels.Write(NewPnt(0, 0), block)
+        msg = String.Empty
+        Return ds
+    End Function
+
+    ''' <summary>
+    ''' Each data cell given by f(z, cell size) from its 3x3 window z(0..8), north-west to south-east
+    ''' by rows; a neighbour that is no-data or off the grid takes the centre's value.
+    ''' </summary>
+    Private Shared Function Neighbourhood(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, ByRef msg As String, _
+                                          ByVal f As Func(Of Double(), Double, Double), Optional ByVal pixelType As rstPixelType = rstPixelType.PT_FLOAT) As IRasterDataset2
+        Dim g As Grid = ReadGrid(raster, msg)
+        If g Is Nothing Then Return Nothing
+        Return WriteGrid(g, g.Map(Function(r, c)
+                                      Dim centre As Double = g.Cells(r, c)
+                                      If Double.IsNaN(centre) Then Return Double.NaN
+                                      Dim z(8) As Double
+                                      For k As Integer = 0 To 8
+                                          Dim rr As Integer = r + k \ 3 - 1, cc As Integer = c + k Mod 3 - 1
+                                          z(k) = If(rr < 0 OrElse cc < 0 OrElse rr >= g.Rows OrElse cc >= g.Cols OrElse Double.IsNaN(g.Cells(rr, cc)), centre, g.Cells(rr, cc))
+                                      Next
+                                      Return f(z, g.CellSize)
+                                  End Function), path, name, format, msg, pixelType)
+    End Function
+
+    ''' <summary>Each data cell given by f(its value, the data cells of its size x size window).</summary>
+    Private Shared Function Focal(ByVal raster As IRaster, ByVal path As String, ByVal name As String, ByVal format As String, ByVal size As Integer, _
+                                  ByRef msg As String, ByVal f As Func(Of Double, List(Of Double), Double)) As IRasterDataset2
+        Dim g As Grid = ReadGrid(raster, msg)
+        If g Is Nothing Then Return Nothing
+        Dim h As Integer = size \ 2
+        Return WriteGrid(g, g.Map(Function(r, c)
+                                      If Double.IsNaN(g.Cells(r, c)) Then Return Double.NaN
+                                      Dim window As New List(Of Double)
+                                      For rr As Integer = Math.Max(0, r - h) To Math.Min(g.Rows - 1, r + h)
+                                          For cc As Integer = Math.Max(0, c - h) To Math.Min(g.Cols - 1, c + h)
+                                              If Not Double.IsNaN(g.Cells(rr, cc)) Then window.Add(g.Cells(rr, cc))
+                                          Next
+                                      Next
+                                      Return f(g.Cells(r, c), window)
+                                  End Function), path, name, format, msg)
+    End Function
+
+    ''' <summary>The rise eastward per map unit of a 3x3 window (Horn).</summary>
+    Private Shared Function DzDx(ByVal z As Double(), ByVal L As Double) As Double
+        Return ((z(2) + 2 * z(5) + z(8)) - (z(0) + 2 * z(3) + z(6))) / (8 * L)
+    End Function
+    ''' <summary>The rise southward per map unit of a 3x3 window (Horn).</summary>
+    Private Shared Function DzDy(ByVal z As Double(), ByVal L As Double) As Double
+        Return ((z(6) + 2 * z(7) + z(8)) - (z(0) + 2 * z(1) + z(2))) / (8 * L)
+    End Function
+    ''' <summary>The compass direction the slope faces downhill, -1 for a flat cell.</summary>
+    Private Shared Function Aspect(ByVal dx As Double, ByVal dy As Double) As Double
+        If dx = 0 AndAlso dy = 0 Then Return -1
+        Dim a As Double = Math.Atan2(dy, -dx) * 180 / Math.PI
+        Return If(a < 0, 90 - a, If(a > 90, 450 - a, 90 - a))
+    End Function
+    ''' <summary>
+    ''' General, plan or profile curvature of a 3x3 window (Zevenbergen and Thorne's surface), in
+    ''' hundredths of a z unit per map unit.
+    ''' </summary>
+    Private Shared Function Curvature(ByVal z As Double(), ByVal L As Double, ByVal kind As String) As Double
+        Dim D As Double = ((z(3) + z(5)) / 2 - z(4)) / (L * L)
+        Dim E As Double = ((z(1) + z(7)) / 2 - z(4)) / (L * L)
+        Dim F As Double = (-z(0) + z(2) + z(6) - z(8)) / (4 * L * L)
+        Dim G As Double = (-z(3) + z(5)) / (2 * L)
+        Dim H As Double = (z(1) - z(7)) / (2 * L)
+        If kind = "general" Then Return -2 * (D + E) * 100
+        If G = 0 AndAlso H = 0 Then Return 0
+        If kind = "plan" Then Return 2 * (D * H * H + E * G * G - F * G * H) / (G * G + H * H) * 100
+        Return -2 * (D * G * G + E * H * H + F * G * H) / (G * G + H * H) * 100
     End Function
 
 #End Region

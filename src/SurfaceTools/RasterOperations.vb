@@ -45,8 +45,7 @@ Module RasterOperations
 
     Try
       'Setting the factory object to handle the creation of the new file
-      givenType = Type.GetTypeFromProgID("esriDataSourcesFile.RasterWorkspaceFactory")
-      Dim obj As Object = Activator.CreateInstance(givenType)
+      Dim obj As Object = CreateObject("esriDataSourcesFile.RasterWorkspaceFactory")
       pWSFact = DirectCast(obj, IWorkspaceFactory)
 
       ' The second argument is a window handle. Zero opens with no parent window.
@@ -192,8 +191,7 @@ Module RasterOperations
 
     Try
       'Setting the factory object to handle the creation of the new file
-      givenType = Type.GetTypeFromProgID("esriDataSourcesFile.RasterWorkspaceFactory")
-      Dim obj As Object = Activator.CreateInstance(givenType)
+      Dim obj As Object = CreateObject("esriDataSourcesFile.RasterWorkspaceFactory")
       pWSFact2 = DirectCast(obj, IWorkspaceFactory2)
 
       'Straighten out the format and pixel depth.

@@ -201,6 +201,7 @@ Module RasterTools
 
     Public Function ETG_CanChangeType(ByVal pRaster As IRaster, ByVal iBand As Short, ByVal sOutType As String, ByRef dNodata As Double, ByRef dNodataOut As Double) As Boolean
         Try
+            sOutType = ETG_OutTypeCode(sOutType)
             Dim pSpatRef As ISpatialReference2 = Nothing
             Dim ePixelType As rstPixelType
             Dim dCellSize As Double
@@ -449,6 +450,7 @@ Module RasterTools
         Dim iCurrCol As Short
 
         Try
+            sOutType = ETG_OutTypeCode(sOutType)
             pRBCollIn = pRasterIn
             iRasterCount = pRBCollIn.Count
             bBool = ETG_GetGridParamsFromRaster(pRasterIn, pSpatRef, ePixelType, iNoDataIn, dCellSize, dLLX, dLLY, lCol, lRow, pEnv)
@@ -1081,6 +1083,22 @@ Module RasterTools
         Else
             ETG_GetOffset = CInt(dReal / dCell)
         End If
+    End Function
+
+    ''' <summary>
+    ''' The output types the callers name as text (the tool's codes such as "Integer 16-bit", and
+    ''' "32_BIT_FLOAT") as the VariantType number that ETG_CanChangeType and ETG_ChangeDataType
+    ''' compare them with; any other text comes back as it is.
+    ''' </summary>
+    Public Function ETG_OutTypeCode(ByVal sOutType As String) As String
+        Select Case UCase(Trim(sOutType))
+            Case "INTEGER 8-BIT" : Return CStr(CInt(vbByte))
+            Case "INTEGER 16-BIT" : Return CStr(CInt(vbInteger))
+            Case "INTEGER 32-BIT" : Return CStr(CInt(vbLong))
+            Case "FLOAT 32-BIT", "32_BIT_FLOAT", "SINGLE" : Return CStr(CInt(vbSingle))
+            Case "FLOAT 8-BIT" : Return CStr(CInt(vbDouble))
+            Case Else : Return sOutType
+        End Select
     End Function
 
     Public Function isNodata(ByVal dVal As Double, ByVal dNodata As Double) As Boolean

@@ -32,11 +32,11 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
         Property BandCount(ParamArray args() As Object) As Object
     End Interface
     Public Interface IRasterPyramid
-        Property Present(ParamArray args() As Object) As Object
-        Sub Create(ParamArray args() As Object)
+        ReadOnly Property Present As Boolean
+        Sub Create()
     End Interface
     Public Interface IRasterPyramid2
-        Property Present(ParamArray args() As Object) As Object
-        Sub Create(ParamArray args() As Object)
+        ReadOnly Property Present As Boolean
+        Sub Create()
     End Interface
 End Namespace

@@ -35,11 +35,11 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IDEWorkspace
     End Interface
     Public Interface IDataset
-        Property Workspace(ParamArray args() As Object) As Object
-        Property BrowseName(ParamArray args() As Object) As Object
-        Property CanDelete(ParamArray args() As Object) As Object
-        Sub Delete(ParamArray args() As Object)
-        Property Name(ParamArray args() As Object) As Object
+        ReadOnly Property Workspace As IWorkspace
+        ReadOnly Property BrowseName As String
+        Function CanDelete() As Boolean
+        Sub Delete()
+        ReadOnly Property Name As String
     End Interface
     Public Interface IDatasetName
         Property Name(ParamArray args() As Object) As Object
@@ -86,11 +86,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub Invalidate(ParamArray args() As Object)
     End Interface
     Public Interface IPixelBlock
-        Property GetVal(ParamArray args() As Object) As Object
+        ReadOnly Property Width As Integer
+        ReadOnly Property Height As Integer
+        Function GetVal(plane As Integer, x As Integer, y As Integer) As Object
     End Interface
     Public Interface IPixelBlock3
-        Property PixelData(ParamArray args() As Object) As Object
-        Property PixelDataByRef(ParamArray args() As Object) As Object
+        Inherits IPixelBlock
+        Property PixelData(plane As Integer) As Object
+        ReadOnly Property PixelDataByRef(plane As Integer) As Object
     End Interface
     Public Interface IQueryAttributes
         Property Application(ParamArray args() As Object) As Object
@@ -104,47 +107,53 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IQueryFilter2
     End Interface
     Public Interface IRaster
-        Property CreatePixelBlock(ParamArray args() As Object) As Object
-        Sub Read(ParamArray args() As Object)
+        Function CreatePixelBlock(size As IPnt) As IPixelBlock
+        Sub Read(tlc As IPnt, block As IPixelBlock)
     End Interface
     Public Interface IRasterBand
-        Property Statistics(ParamArray args() As Object) As Object
-        Sub ComputeStatsAndHist(ParamArray args() As Object)
+        ReadOnly Property Statistics As IRasterStatistics
+        Sub ComputeStatsAndHist()
     End Interface
     Public Interface IRasterBandCollection
-        Property Item(ParamArray args() As Object) As Object
-        Property Count(ParamArray args() As Object) As Object
+        ReadOnly Property Item(index As Integer) As IRasterBand
+        ReadOnly Property Count As Integer
     End Interface
     Public Interface IRasterDataset
     End Interface
     Public Interface IRasterDataset2
-        Property CreateFullRaster(ParamArray args() As Object) As Object
+        Inherits IRasterDataset
+        Function CreateFullRaster() As IRaster
     End Interface
+    ''' <summary>NoDataValue holds one value per band (an array); it can be set from one value.</summary>
     Public Interface IRasterProps
-        Property NoDataValue(ParamArray args() As Object) As Object
-        Property PixelType(ParamArray args() As Object) As Object
-        Property Width(ParamArray args() As Object) As Object
-        Property Height(ParamArray args() As Object) As Object
-        Property SpatialReference(ParamArray args() As Object) As Object
-        Property Extent(ParamArray args() As Object) As Object
-        Property MeanCellSize(ParamArray args() As Object) As Object
+        Property NoDataValue As Object
+        ReadOnly Property PixelType As rstPixelType
+        ReadOnly Property Width As Integer
+        ReadOnly Property Height As Integer
+        ReadOnly Property SpatialReference As ISpatialReference
+        ReadOnly Property Extent As IEnvelope
+        ReadOnly Property MeanCellSize As IPnt
     End Interface
     Public Interface IRasterStatistics
-        Sub Recalculate(ParamArray args() As Object)
-        Property Minimum(ParamArray args() As Object) As Object
-        Property Maximum(ParamArray args() As Object) As Object
+        Sub Recalculate()
+        ReadOnly Property Minimum As Double
+        ReadOnly Property Maximum As Double
+        ReadOnly Property Mean As Double
     End Interface
     Public Interface IRasterWorkspace
-        Property OpenRasterDataset(ParamArray args() As Object) As Object
+        Function OpenRasterDataset(name As String) As IRasterDataset
     End Interface
     Public Interface IRasterWorkspace2
-        Property CreateRasterDataset(ParamArray args() As Object) As Object
+        Inherits IRasterWorkspace
+        Function CreateRasterDataset(name As String, format As String, origin As IPoint, columnCount As Integer, rowCount As Integer,
+                                     cellSizeX As Double, cellSizeY As Double, numBands As Integer, pixelType As rstPixelType,
+                                     spatialReference As ISpatialReference, permanent As Boolean) As IRasterDataset
     End Interface
     Public Interface IRawPixels
-        Property AcquireCache(ParamArray args() As Object) As Object
-        Property CreatePixelBlock(ParamArray args() As Object) As Object
-        Sub Write(ParamArray args() As Object)
-        Sub ReturnCache(ParamArray args() As Object)
+        Function AcquireCache() As Object
+        Function CreatePixelBlock(size As IPnt) As IPixelBlock3
+        Sub Write(tlc As IPnt, block As IPixelBlock)
+        Sub ReturnCache(cache As Object)
     End Interface
     Public Interface ISpatialFilter
         Property GeometryField(ParamArray args() As Object) As Object
@@ -164,18 +173,18 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property IsTin(ParamArray args() As Object) As Object
     End Interface
     Public Interface IWorkspace
-        Property PathName(ParamArray args() As Object) As Object
+        ReadOnly Property PathName As String
         Property DatasetNames(ParamArray args() As Object) As Object
     End Interface
     Public Interface IWorkspace2
         Property NameExists(ParamArray args() As Object) As Object
     End Interface
     Public Interface IWorkspaceFactory
-        Property OpenFromFile(ParamArray args() As Object) As Object
+        Function OpenFromFile(fileName As String, hWnd As Integer) As IWorkspace
         Property Open(ParamArray args() As Object) As Object
     End Interface
     Public Interface IWorkspaceFactory2
-        Property OpenFromFile(ParamArray args() As Object) As Object
+        Inherits IWorkspaceFactory
     End Interface
     Public Interface IWorkspaceName
         Property ConnectionProperties(ParamArray args() As Object) As Object

@@ -689,6 +689,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Public Function OpenDataset(value As IGPValue) As Object Implements IGPUtilities.OpenDataset
             Dim layer As ILayer = DecodeLayer(value)
             If TypeOf value Is DETin AndAlso TypeOf layer Is ITinLayer Then Return CType(layer, ITinLayer).Dataset
+            If TypeOf value Is DERasterDataset AndAlso TypeOf layer Is RasterLayer Then Return CType(layer, RasterLayer).Dataset
             Return layer
         End Function
         Public Sub DecodeFeatureLayer(pValue As IGPValue, ByRef ppFC As IFeatureClass, ByRef ppQF As IQueryFilter) Implements IGPUtilities.DecodeFeatureLayer

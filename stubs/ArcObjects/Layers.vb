@@ -8,12 +8,16 @@ Imports System.Drawing
 Imports System.IO
 
 Namespace ESRI.ArcGIS.DataSourcesRaster
-    ''' <summary>An ESRI ASCII grid: header and cell values, rows from north to south.</summary>
+    ''' <summary>
+    ''' An ESRI ASCII grid: header and cell values, rows from north to south. IsFloat tells a grid of
+    ''' floating-point cells (written with a decimal point) from one of integers.
+    ''' </summary>
     Public Class AsciiGrid
         Public NCols, NRows As Integer
         Public XLL, YLL, CellSize As Double
         Public NoData As Double = -9999
         Public Values As Double(,)
+        Public IsFloat As Boolean
 
         Public Shared Function Read(path As String) As AsciiGrid
             Dim g As New AsciiGrid()
@@ -38,7 +42,9 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             ReDim g.Values(g.NRows - 1, g.NCols - 1)
             For r As Integer = 0 To g.NRows - 1
                 For c As Integer = 0 To g.NCols - 1
-                    g.Values(r, c) = Double.Parse(tokens.Dequeue(), inv)
+                    Dim t As String = tokens.Dequeue()
+                    g.Values(r, c) = Double.Parse(t, inv)
+                    If t.IndexOfAny(New Char() {"."c, "e"c, "E"c}) >= 0 AndAlso g.Values(r, c) <> g.NoData Then g.IsFloat = True
                 Next
             Next
             Return g
@@ -53,7 +59,9 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
                 For r As Integer = 0 To NRows - 1
                     Dim row(NCols - 1) As String
                     For c As Integer = 0 To NCols - 1
-                        row(c) = Values(r, c).ToString("R", inv)
+                        Dim v As Double = Values(r, c)
+                        row(c) = If(IsFloat OrElse v = NoData, v.ToString("R", inv), Math.Round(v).ToString("R", inv))
+                        If IsFloat AndAlso v <> NoData AndAlso v = Math.Floor(v) AndAlso Math.Abs(v) < 1.0E+15 Then row(c) &= ".0"
                     Next
                     w.WriteLine(String.Join(" ", row))
                 Next
@@ -91,11 +99,17 @@ Namespace ESRI.ArcGIS.Carto
     Public Class RasterLayer
         Inherits LayerBase
         Implements IRasterLayer
-        Public Grid As DataSourcesRaster.AsciiGrid
+        Public Dataset As DataSourcesRaster.RasterDataset
         Private m_path As String
+        Public ReadOnly Property Grid As DataSourcesRaster.AsciiGrid
+            Get
+                Return If(Dataset Is Nothing, Nothing, Dataset.Grid)
+            End Get
+        End Property
         Public Sub CreateFromFilePath(path As String)
-            Grid = DataSourcesRaster.AsciiGrid.Read(path)
-            m_path = path
+            Dataset = DataSourcesRaster.RasterDataset.Open(path)
+            If Dataset Is Nothing Then Throw New FileNotFoundException("Raster not found", path)
+            m_path = Dataset.FilePath
             Name = IO.Path.GetFileName(path)
         End Sub
         Public Property FilePath(ParamArray args() As Object) As Object Implements IRasterLayer.FilePath
@@ -108,10 +122,10 @@ Namespace ESRI.ArcGIS.Carto
         End Property
         Public Property Raster(ParamArray args() As Object) As Object Implements IRasterLayer.Raster
             Get
-                Return Grid
+                Return If(Dataset Is Nothing, Nothing, Dataset.CreateFullRaster())
             End Get
             Set(value As Object)
-                Grid = CType(value, DataSourcesRaster.AsciiGrid)
+                Dataset = CType(value, DataSourcesRaster.Raster).Dataset
             End Set
         End Property
         Private m_renderer As Object
@@ -123,8 +137,15 @@ Namespace ESRI.ArcGIS.Carto
                 m_renderer = value
             End Set
         End Property
+        ''' <summary>The layer over a raster dataset (or the file a path names).</summary>
         Public Sub CreateFromDataset(ParamArray args() As Object) Implements IRasterLayer.CreateFromDataset
-            CreateFromFilePath(CStr(args(0)))
+            If TypeOf args(0) Is DataSourcesRaster.RasterDataset Then
+                Dataset = CType(args(0), DataSourcesRaster.RasterDataset)
+                m_path = Dataset.FilePath
+                Name = Dataset.BrowseName
+            Else
+                CreateFromFilePath(CStr(args(0)))
+            End If
         End Sub
         Public Overrides ReadOnly Property Extent As IEnvelope
             Get
