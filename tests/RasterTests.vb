@@ -20,9 +20,9 @@ Public Class RasterTests
         IO.Directory.CreateDirectory(m_dir)
     End Sub
 
-    ''' <summary>Writes a grid of size x size cells of 10 units, z = f(column, row from the north); NaN is no-data.</summary>
-    Private Function Dem(name As String, size As Integer, f As Func(Of Integer, Integer, Double)) As IRaster
-        Dim sb As New Text.StringBuilder(String.Format("ncols {0}{1}nrows {0}{1}xllcorner 0{1}yllcorner 0{1}cellsize 10{1}NODATA_value -9999{1}", size, vbLf))
+    ''' <summary>Writes a grid of size x size cells (of 10 units), z = f(column, row from the north); NaN is no-data.</summary>
+    Private Function Dem(name As String, size As Integer, f As Func(Of Integer, Integer, Double), Optional cell As Integer = 10) As IRaster
+        Dim sb As New Text.StringBuilder(String.Format("ncols {0}{1}nrows {0}{1}xllcorner 0{1}yllcorner 0{1}cellsize {2}{1}NODATA_value -9999{1}", size, vbLf, cell))
         For r As Integer = 0 To size - 1
             sb.AppendLine(String.Join(" ", Enumerable.Range(0, size).Select(Function(c) If(Double.IsNaN(f(c, r)), -9999, f(c, r)).ToString("0.0###", Inv))))
         Next
@@ -229,6 +229,11 @@ Public Class RasterTests
         Dim g = Result(GridCalculator.ETG_CalcRastersA(m_dir, "calc", Format, a, b, Nothing, Nothing, "A*2+B", True, False, True), "calc", "no result")
         Assert.Equal(12.0, g.Values(1, 1))
         Assert.Equal(g.NoData, g.Values(0, 1))
+        ' A raster of another cell size is resampled to A's first.
+        Dim coarse = Dem("coarse", 2, Function(c, r) 5, 20)
+        g = Result(GridCalculator.ETG_CalcRastersA(m_dir, "calc2", Format, Dem("a4", 4, Function(c, r) c), coarse, Nothing, Nothing, "A+B", True, False, True), "calc2", "no result")
+        Assert.Equal({4, 4}, {g.NCols, g.NRows})
+        Assert.Equal(8.0, g.Values(3, 3))
     End Sub
 
     <Fact>

@@ -154,6 +154,13 @@ Module NameFactory
         Return New GPToolName(ToolName(index), Tools()(index))
     End Function
 
+    ''' <summary>
+    ''' The name objects of all the tools, in index order.
+    ''' </summary>
+    Public Function ToolNameObjects() As GPToolName()
+        Return (From i In Tools().Keys Order By i Select New GPToolName(ToolName(i), Tools()(i))).ToArray()
+    End Function
+
     Public Function bi(ByVal index As Integer) As IName
         Return GetFunctionName(index)
     End Function

@@ -1,7 +1,7 @@
 ' Stand-in for the ArcMap program (the start): a main window that does ArcMap's part for the
 ' extension and no more - a map view with a table of contents, Add Data, the extension's toolbars
 ' built from their items by ProgId, and a Commands menu with every command and tool the extension
-' registers. See the README.
+' registers; the Toolbox menu and the command line are in Toolbox.vb. See the README.
 Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.InteropServices
@@ -24,6 +24,10 @@ Namespace ArcMap
                                                         Console.Error.WriteLine(e.Exception.ToString())
                                                         MessageBox.Show(e.Exception.Message, "ArcMap")
                                                     End Sub
+            If args.Contains("--run") Then
+                Environment.ExitCode = Toolbox.RunProcess(args)
+                Return
+            End If
             Dim main As New MainForm()
             For Each a As String In args
                 main.AddData(a)
@@ -88,6 +92,7 @@ Namespace ArcMap
         Public ReadOnly App As MxApplication
         Public ReadOnly Ext As Extension
         Public ReadOnly Commands As New Dictionary(Of Type, ICommand)
+        Public ReadOnly Toolbox As Toolbox
         Public ReadOnly MapView As New MapPanel()
         Public ReadOnly Toc As New CheckedListBox()
         Public ReadOnly Status As New StatusStrip()
@@ -118,6 +123,8 @@ Namespace ArcMap
             fileMenu.DropDownItems.Add("Exit", Nothing, Sub() Close())
             m_menu.Items.Add(fileMenu)
             m_menu.Items.Add(BuildCommandsMenu())
+            Toolbox = New Toolbox(Me)
+            m_menu.Items.Add(Toolbox.Menu())
             For Each tb As Type In Ext.Registered("MxCommandBars")
                 Dim bar = CType(Activator.CreateInstance(tb), BaseToolbar)
                 If TypeOf bar Is BaseMenu Then
@@ -247,8 +254,8 @@ Namespace ArcMap
             End Using
         End Sub
 
-        ''' <summary>Adds a raster (ASCII grid), a shapefile or a TIN (its folder or tin.txt) to the focus map.</summary>
-        Public Sub AddData(path As String)
+        ''' <summary>Adds a raster (ASCII grid), a shapefile or a TIN (its folder or tin.txt) to the focus map; quiet writes an error to stdout.</summary>
+        Public Sub AddData(path As String, Optional quiet As Boolean = False)
             Try
                 Dim layer As LayerBase
                 If Directory.Exists(path) OrElse System.IO.Path.GetFileName(path).ToLowerInvariant() = "tin.txt" Then
@@ -267,6 +274,7 @@ Namespace ArcMap
                 Map.AddLayer(layer)
                 Document.UpdateContents()
             Catch ex As Exception
+                If quiet Then Console.WriteLine("ERROR " & path & ": " & ex.Message) : Return
                 MessageBox.Show(Me, path & ": " & ex.Message, "Add Data")
             End Try
         End Sub

@@ -34,6 +34,14 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
             ComponentCategory.Unregister("MxCommandBars", regKey)
         End Sub
     End Class
+    Public Class GPFunctionFactories
+        Public Shared Sub Register(regKey As String)
+            ComponentCategory.Register("GPFunctionFactories", regKey)
+        End Sub
+        Public Shared Sub Unregister(regKey As String)
+            ComponentCategory.Unregister("GPFunctionFactories", regKey)
+        End Sub
+    End Class
 End Namespace
 
 Namespace ESRI.ArcGIS.ADF.BaseClasses

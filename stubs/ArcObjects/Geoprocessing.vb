@@ -790,4 +790,49 @@ Namespace ESRI.ArcGIS.Geoprocessing
     Public Class GPUtilitiesClass
         Inherits GPUtilities
     End Class
+
+    ' ---- function factories ----
+
+    ''' <summary>A tool as a function factory lists it: its function name and display name.</summary>
+    Public Interface IGPName
+        Property Name As String
+        Property DisplayName As String
+    End Interface
+    Public Class GPFunctionName
+        Implements IGPName, IName
+        Public Property Name As String = "" Implements IGPName.Name
+        Public Property DisplayName As String = "" Implements IGPName.DisplayName
+    End Class
+    Public Interface IEnumGPName
+        Function [Next]() As IGPName
+        Sub Reset()
+    End Interface
+    ''' <summary>Names in the order added: Next gives each once, then Nothing.</summary>
+    Public Class EnumGPName
+        Implements IEnumGPName
+        Private ReadOnly m_items As New List(Of IGPName)
+        Private m_pos As Integer
+        Public Sub Add(name As IGPName)
+            m_items.Add(name)
+        End Sub
+        Public Function [Next]() As IGPName Implements IEnumGPName.Next
+            If m_pos >= m_items.Count Then Return Nothing
+            m_pos += 1
+            Return m_items(m_pos - 1)
+        End Function
+        Public Sub Reset() Implements IEnumGPName.Reset
+            m_pos = 0
+        End Sub
+    End Class
+    ''' <summary>
+    ''' What the host finds tools through: a class registered in the component category
+    ''' GPFunctionFactories lists its tools by function name and creates them.
+    ''' </summary>
+    Public Interface IGPFunctionFactory
+        ReadOnly Property Name As String
+        ReadOnly Property [Alias] As String
+        Function GetFunction(name As String) As IGPFunction
+        Function GetFunctionName(name As String) As IName
+        Function GetFunctionNames() As IEnumGPName
+    End Interface
 End Namespace
