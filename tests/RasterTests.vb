@@ -205,7 +205,7 @@ Public Class RasterTests
     Public Sub ChangeRasterTypeConvertsToTheToolsCode()
         Dim msg As String = ""
         Dim src = Dem("floats", 3, Function(c, r) c + 0.4)
-        Dim ds = RasterTools.ETG_ChangeDataType(src, m_dir, "int16", Format, "Integer 16-bit", True, True)
+        Dim ds = RasterTools.ETG_ChangeDataType(src, m_dir, "int16", Format, "Integer 16-bit", True, False)
         Dim g = Result(ds, "int16", "ETG_ChangeDataType gave no raster")
         Assert.False(g.IsFloat)
         Assert.Equal({0.0, 1.0, 2.0}, {g.Values(0, 0), g.Values(0, 1), g.Values(0, 2)})
