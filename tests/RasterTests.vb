@@ -11,34 +11,15 @@ Imports SurfaceTools
 ''' would give.
 ''' </summary>
 Public Class RasterTests
-    Private Shared ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
-    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "fenlania_raster_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_dir As String = NewFolder()
     Private ReadOnly Format As String = StringTable.vj(90047)
     Private ReadOnly Core As ETS40_92.ETS_Core = New ETS40_92.ETS_CoreClass
 
-    Public Sub New()
-        IO.Directory.CreateDirectory(m_dir)
-    End Sub
-
-    ''' <summary>Writes a grid of size x size cells (of 10 units), z = f(column, row from the north); NaN is no-data.</summary>
     Private Function Dem(name As String, size As Integer, f As Func(Of Integer, Integer, Double), Optional cell As Integer = 10) As IRaster
-        Dim sb As New Text.StringBuilder(String.Format("ncols {0}{1}nrows {0}{1}xllcorner 0{1}yllcorner 0{1}cellsize {2}{1}NODATA_value -9999{1}", size, vbLf, cell))
-        For r As Integer = 0 To size - 1
-            sb.AppendLine(String.Join(" ", Enumerable.Range(0, size).Select(Function(c) If(Double.IsNaN(f(c, r)), -9999, f(c, r)).ToString("0.0###", Inv))))
-        Next
-        Dim path As String = IO.Path.Combine(m_dir, name)
-        IO.File.WriteAllText(path, sb.ToString())
-        Return Open(path)
+        Return GisData.Dem(m_dir, name, size, f, cell)
     End Function
-    ''' <summary>A raster dataset value opened and read as the tools do.</summary>
-    Private Shared Function Open(path As String) As IRaster
-        Dim value As IGPValue = New DERasterDatasetType().CreateValue(path)
-        Return CType(New GPUtilities().OpenDataset(value), IRasterDataset2).CreateFullRaster()
-    End Function
-    ''' <summary>The cells of an output raster as written, with its header.</summary>
     Private Function Result(ds As IRasterDataset2, name As String, msg As String) As AsciiGrid
-        Assert.True(ds IsNot Nothing, msg)
-        Return AsciiGrid.Read(IO.Path.Combine(m_dir, name))
+        Return Cells(ds, m_dir, name, msg)
     End Function
 
     <Fact>

@@ -17,7 +17,7 @@ Namespace ETS40_92
 ''' The raster surface members compute on the grid (Grid helpers at the end). A member not
 ''' written yet reports that it gave no result.
 ''' </remarks>
-Public Class ETS_Core
+Partial Public Class ETS_Core
     Implements _ETS_Core
 
     ''' <summary>
@@ -172,20 +172,6 @@ Public Class ETS_Core
         Return result
     End Function
 
-    Public Function CutFillRaster(ByVal polygons As IFeatureClass, ByVal raster As IRaster, ByVal path As String, ByVal name As String, _
-                                  ByVal format As String, ByVal heightField As String, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CutFillRaster")
-        Return Nothing
-    End Function
-
-    Public Function ViewshedRaster(ByVal observers As IFeatureClass, ByVal surface As IRaster, ByVal path As String, ByVal name As String, _
-                                   ByVal format As String, ByVal offsetField As String, ByVal offset As Double, _
-                                   ByVal useCurvature As Boolean, ByVal refraction As Double, ByVal earthDiameter As Double, _
-                                   ByVal maxDistance As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("ViewshedRaster")
-        Return Nothing
-    End Function
-
 #End Region
 
 #Region "Raster creation, distance and allocation"
@@ -231,86 +217,6 @@ Public Class ETS_Core
                                   End Function), path, name, format, msg)
     End Function
 
-    Public Function FeaturesToRaster(ByVal features As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                     ByVal heightField As String, ByVal cellSize As Double, ByVal valueField As String, _
-                                     ByVal templateRaster As IRaster, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("FeaturesToRaster")
-        Return Nothing
-    End Function
-
-    Public Function ContoursToRaster(ByVal contours As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                     ByVal heightField As String, ByVal cellSize As Double, ByRef msg As String) As IRasterDataset2 _
-                                     Implements _ETS_Core.ContoursToRaster
-        msg = NoResult("ContoursToRaster")
-        Return Nothing
-    End Function
-
-    Public Function IDW(ByVal points As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                        ByVal zField As String, ByVal power As Double, ByVal searchRadius As Double, ByVal maxPoints As Short, _
-                        ByVal cellSize As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("IDW")
-        Return Nothing
-    End Function
-
-    Public Function Density(ByVal points As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                            ByVal populationField As String, ByVal cellSize As Double, ByVal radius As Double, _
-                            ByVal areaScale As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("Density")
-        Return Nothing
-    End Function
-
-    Public Function EUCDistance(ByVal sources As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                ByVal cellSize As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("EUCDistance")
-        Return Nothing
-    End Function
-
-    Public Function EUCDirection(ByVal sources As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                 ByVal cellSize As Double, ByRef msg As String) As IRasterDataset2 Implements _ETS_Core.EUCDirection
-        msg = NoResult("EUCDirection")
-        Return Nothing
-    End Function
-
-    Public Function Voronoi(ByVal points As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                            ByVal valueField As String, ByVal cellSize As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("Voronoi")
-        Return Nothing
-    End Function
-
-    Public Function WeightedVoronoi(ByVal points As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                    ByVal nameField As String, ByVal weightField As String, ByVal minRadius As Double, _
-                                    ByVal distortion As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("WeightedVoronoi")
-        Return Nothing
-    End Function
-
-    Public Function CostDistanceSource(ByVal sources As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                       ByVal costField As String, ByVal cellSize As Double, ByVal maxDistance As Double, _
-                                       ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CostDistanceSource")
-        Return Nothing
-    End Function
-
-    Public Function CostAllocationSource(ByVal sources As IFeatureClass, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                         ByVal idField As String, ByVal costField As String, ByVal cellSize As Double, _
-                                         ByVal maxDistance As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CostAllocationSource")
-        Return Nothing
-    End Function
-
-    Public Function CostDistanceRaster(ByVal costRaster As IRaster, ByVal sources As IFeatureClass, ByVal path As String, ByVal name As String, _
-                                       ByVal format As String, ByVal maxDistance As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CostDistanceRaster")
-        Return Nothing
-    End Function
-
-    Public Function CostAllocationRaster(ByVal costRaster As IRaster, ByVal sources As IFeatureClass, ByVal path As String, ByVal name As String, _
-                                         ByVal format As String, ByVal idField As String, ByVal maxDistance As Double, _
-                                         ByRef msg As String) As IRasterDataset2
-        msg = NoResult("CostAllocationRaster")
-        Return Nothing
-    End Function
-
 #End Region
 
 #Region "Raster clip and erase"
@@ -334,47 +240,9 @@ Public Class ETS_Core
         Return WriteGrid(clip, clip.Map(Function(r, c) g.Cells(r + r0, c + c0)), path, name, format, msg)
     End Function
 
-    Public Function ClipRasterWithFeatures(ByVal raster As IRaster, ByVal polygons As IFeatureClass, ByVal path As String, ByVal name As String, _
-                                           ByVal format As String, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("ClipRasterWithFeatures")
-        Return Nothing
-    End Function
-
-    Public Function EraseRasterWithFeatures(ByVal raster As IRaster, ByVal polygons As IFeatureClass, ByVal path As String, ByVal name As String, _
-                                            ByVal format As String, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("EraseRasterWithFeatures")
-        Return Nothing
-    End Function
-
 #End Region
 
 #Region "Raster to features"
-
-    Public Function InterpolateContoursRaster(ByVal raster As IRaster, ByVal outFeatureClass As String, ByVal interval As Double, _
-                                              ByVal baseContour As Double, ByVal mode As Short, ByVal smooth As Boolean, _
-                                              ByRef msg As String) As IFeatureClass
-        msg = NoResult("InterpolateContoursRaster")
-        Return Nothing
-    End Function
-
-    Public Function FeaturesTo3DRaster(ByVal features As IFeatureClass, ByVal surface As IRaster, ByVal outFeatureClass As String, _
-                                       ByVal sampleDistance As Double, ByRef msg As String) As IFeatureClass
-        msg = NoResult("FeaturesTo3DRaster")
-        Return Nothing
-    End Function
-
-    Public Function PointStatistics(ByVal points As IFeatureClass, ByVal surface As IRaster, ByVal outFeatureClass As String, _
-                                    ByVal field As String, ByVal classCount As Short, ByVal classBreaks As String, _
-                                    ByRef msg As String) As IFeatureClass
-        msg = NoResult("PointStatistics")
-        Return Nothing
-    End Function
-
-    Public Function ZonalStatistics(ByVal zones As IFeatureClass, ByVal values As IRaster, ByVal outFeatureClass As String, _
-                                    ByVal statistics As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("ZonalStatistics")
-        Return Nothing
-    End Function
 
 #End Region
 
@@ -557,7 +425,6 @@ Public Class ETS_Core
 
 #End Region
 
-
 #Region "Grid helpers"
 
     ''' <summary>The no-data value of the rasters the members write.</summary>
@@ -590,6 +457,18 @@ Public Class ETS_Core
                 Next
             Next
             Return result
+        End Function
+        ''' <summary>The centre of a cell as a point.</summary>
+        Public Function Centre(ByVal r As Integer, ByVal c As Integer) As IPoint
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(LLX + (c + 0.5) * CellSize, LLY + (Rows - r - 0.5) * CellSize)
+            Return p
+        End Function
+        ''' <summary>The cell (row, column) holding a map position; False when it is off the grid.</summary>
+        Public Function CellOf(ByVal x As Double, ByVal y As Double, ByRef r As Integer, ByRef c As Integer) As Boolean
+            c = CInt(Math.Floor((x - LLX) / CellSize))
+            r = Rows - 1 - CInt(Math.Floor((y - LLY) / CellSize))
+            Return r >= 0 AndAlso c >= 0 AndAlso r < Rows AndAlso c < Cols
         End Function
         ''' <summary>An empty grid of whole cells over an extent, from its lower left corner.</summary>
         Public Shared Function Over(ByVal extent As IEnvelope, ByVal cellSize As Double, ByVal sr As ISpatialReference, ByRef msg As String) As Grid
@@ -684,6 +563,91 @@ Public Class ETS_Core
                                       Next
                                       Return f(g.Cells(r, c), window)
                                   End Function), path, name, format, msg)
+    End Function
+
+    ''' <summary>The features of a feature class, in order.</summary>
+    Private Shared Function ReadFeatures(ByVal fc As IFeatureClass) As List(Of IFeature)
+        Dim list As New List(Of IFeature)
+        Dim cursor As IFeatureCursor = fc.Search(Nothing, False)
+        Dim f As IFeature = cursor.NextFeature()
+        Do While f IsNot Nothing
+            list.Add(f)
+            f = cursor.NextFeature()
+        Loop
+        Return list
+    End Function
+
+    ''' <summary>
+    ''' A new feature class at the full path given (a shapefile in an existing folder) of the geometry
+    ''' type, with Z values when hasZ, and after FID and Shape the fields given as pairs of name and
+    ''' esriFieldType. Nothing, with the reason in msg, when it exists already or can't be made.
+    ''' </summary>
+    Private Shared Function NewFeatureClass(ByVal fullName As String, ByVal type As esriGeometryType, ByVal hasZ As Boolean, ByRef msg As String, _
+                                            ByVal ParamArray fields() As Object) As IFeatureClass
+        Try
+            If IO.Path.DirectorySeparatorChar = "/"c Then fullName = fullName.Replace("\"c, "/"c)
+            Dim name As String = IO.Path.GetFileName(fullName)
+            Dim ws As IFeatureWorkspace = CType(CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory"), IWorkspaceFactory).OpenFromFile(IO.Path.GetDirectoryName(fullName), 0)
+            If CType(ws, IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, name) Then
+                msg = " ETS_Core: the feature class " & fullName & " exists already"
+                Return Nothing
+            End If
+            Dim edit As IFieldsEdit = New Fields
+            Dim shape As IFieldEdit = New Field
+            Dim def As IGeometryDefEdit = New GeometryDef
+            def.GeometryType_2 = type
+            def.HasZ_2 = hasZ
+            shape.Name_2 = "Shape"
+            shape.Type_2 = esriFieldType.esriFieldTypeGeometry
+            shape.GeometryDef_2 = def
+            edit.AddField(shape)
+            For i As Integer = 0 To fields.Length - 2 Step 2
+                Dim f As IFieldEdit = New Field
+                f.Name_2 = CStr(fields(i))
+                f.Type_2 = CType(fields(i + 1), esriFieldType)
+                edit.AddField(f)
+            Next
+            msg = String.Empty
+            Return ws.CreateFeatureClass(name, edit, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Catch ex As Exception
+            msg = " ETS_Core: the feature class " & fullName & " could not be created: " & ex.Message
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' For each cell of g the index (in features) of the first feature covering the cell: a polygon
+    ''' holding its centre, a point inside it, a line passing within half a cell of its centre; -1
+    ''' for none.
+    ''' </summary>
+    Private Shared Function CoverCells(ByVal g As Grid, ByVal features As List(Of IFeature)) As Integer(,)
+        Dim cover(g.Rows - 1, g.Cols - 1) As Integer
+        For r As Integer = 0 To g.Rows - 1
+            For c As Integer = 0 To g.Cols - 1
+                cover(r, c) = -1
+            Next
+        Next
+        For k As Integer = features.Count - 1 To 0 Step -1
+            Dim shape As IGeometry = features(k).Shape
+            If shape Is Nothing OrElse shape.IsEmpty Then Continue For
+            Dim r0, c0, r1, c1 As Integer
+            Dim env As IEnvelope = shape.Envelope
+            g.CellOf(env.XMin, env.YMax, r0, c0)
+            g.CellOf(env.XMax, env.YMin, r1, c1)
+            For r As Integer = Math.Max(0, r0) To Math.Min(g.Rows - 1, r1)
+                For c As Integer = Math.Max(0, c0) To Math.Min(g.Cols - 1, c1)
+                    Dim centre As IPoint = g.Centre(r, c)
+                    Dim hit As Boolean
+                    Select Case shape.GeometryType
+                        Case esriGeometryType.esriGeometryPolygon : hit = CType(shape, IRelationalOperator).Contains(centre)
+                        Case esriGeometryType.esriGeometryPoint : hit = True
+                        Case Else : hit = CType(shape, IProximityOperator).ReturnDistance(centre) <= g.CellSize / 2
+                    End Select
+                    If hit Then cover(r, c) = k
+                Next
+            Next
+        Next
+        Return cover
     End Function
 
     ''' <summary>The rise eastward per map unit of a 3x3 window (Horn).</summary>

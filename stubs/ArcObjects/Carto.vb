@@ -38,7 +38,7 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
     Public Interface IFeatureLayer
         Inherits ILayer
-        Property FeatureClass(ParamArray args() As Object) As Object
+        Property FeatureClass As IFeatureClass
         Property DataSourceType(ParamArray args() As Object) As Object
     End Interface
     Public Interface IFeatureSelection

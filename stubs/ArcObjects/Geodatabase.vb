@@ -48,29 +48,38 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property [Next](ParamArray args() As Object) As Object
     End Interface
     Public Interface IFeature
-        Property ShapeCopy(ParamArray args() As Object) As Object
-        Property Shape(ParamArray args() As Object) As Object
+        ReadOnly Property ShapeCopy As IGeometry
+        Property Shape As IGeometry
+        Property Value(index As Integer) As Object
+        ReadOnly Property OID As Integer
+        ReadOnly Property Fields As IFields
+        Sub Store()
     End Interface
     Public Interface IFeatureBuffer
-        Property Shape(ParamArray args() As Object) As Object
-        Property Value(ParamArray args() As Object) As Object
+        Property Shape As IGeometry
+        Property Value(index As Integer) As Object
     End Interface
     Public Interface IFeatureClass
-        Property Insert(ParamArray args() As Object) As Object
-        Property CreateFeatureBuffer(ParamArray args() As Object) As Object
-        Property Fields(ParamArray args() As Object) As Object
-        Property ShapeType(ParamArray args() As Object) As Object
-        Property FindField(ParamArray args() As Object) As Object
-        Property FeatureCount(ParamArray args() As Object) As Object
-        Property ShapeFieldName(ParamArray args() As Object) As Object
-        Property Search(ParamArray args() As Object) As Object
-        Property FeatureType(ParamArray args() As Object) As Object
+        Function Insert(useBuffering As Boolean) As IFeatureCursor
+        Function CreateFeatureBuffer() As IFeatureBuffer
+        ReadOnly Property Fields As IFields
+        ReadOnly Property ShapeType As esriGeometryType
+        Function FindField(name As String) As Integer
+        Function FeatureCount(filter As IQueryFilter) As Integer
+        ReadOnly Property ShapeFieldName As String
+        Function Search(filter As IQueryFilter, recycling As Boolean) As IFeatureCursor
+        ReadOnly Property FeatureType As esriFeatureType
+        ReadOnly Property AliasName As String
     End Interface
     Public Interface IFeatureCursor
-        Function InsertFeature(ParamArray args() As Object) As Object
-        Property NextFeature(ParamArray args() As Object) As Object
+        Function InsertFeature(buffer As IFeatureBuffer) As Object
+        Function NextFeature() As IFeature
+        Sub Flush()
     End Interface
     Public Interface IFeatureWorkspace
+        Function OpenFeatureClass(name As String) As IFeatureClass
+        Function CreateFeatureClass(name As String, fields As IFields, CLSID As UID, EXTCLSID As UID, featureType As esriFeatureType,
+                                    shapeFieldName As String, configKeyword As String) As IFeatureClass
     End Interface
     Public Interface IFeatureWorkspaceManage
         Property CanDelete(ParamArray args() As Object) As Object
@@ -103,6 +112,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property QueryFilter(ParamArray args() As Object) As Object
     End Interface
     Public Interface IQueryFilter
+        Property WhereClause As String
     End Interface
     Public Interface IQueryFilter2
     End Interface
@@ -156,10 +166,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub ReturnCache(cache As Object)
     End Interface
     Public Interface ISpatialFilter
-        Property GeometryField(ParamArray args() As Object) As Object
+        Inherits IQueryFilter
+        Property GeometryField As String
         Property OutputSpatialReference(ParamArray args() As Object) As Object
-        Property SpatialRel(ParamArray args() As Object) As Object
-        Property Geometry(ParamArray args() As Object) As Object
+        Property SpatialRel As esriSpatialRelEnum
+        Property Geometry As IGeometry
     End Interface
     Public Interface IStandaloneTable
     End Interface
@@ -177,7 +188,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property DatasetNames(ParamArray args() As Object) As Object
     End Interface
     Public Interface IWorkspace2
-        Property NameExists(ParamArray args() As Object) As Object
+        Function NameExists(type As esriDatasetType, name As String) As Boolean
     End Interface
     Public Interface IWorkspaceFactory
         Function OpenFromFile(fileName As String, hWnd As Integer) As IWorkspace
@@ -201,8 +212,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
     Public Class QueryAttributes
     End Class
-    Public Class SpatialFilter
-    End Class
     Public Class WorkspaceName
     End Class
     Public Enum esriDatasetType
@@ -211,6 +220,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Enum
     Public Enum esriFeatureType
         esriFTAnnotation = 0
+        esriFTSimple = 1
     End Enum
     Public Enum esriGPRasterBandType
         esriGPRasterBandTypeGeneric = 0
@@ -254,12 +264,21 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IGeometryDef
         ReadOnly Property HasZ As Boolean
         ReadOnly Property HasM As Boolean
+        ReadOnly Property GeometryType As esriGeometryType
     End Interface
-    ''' <summary>The geometry of a shape field: whether it has Z and M values.</summary>
+    ''' <summary>As in COM, a geometry definition is set through its _2 names.</summary>
+    Public Interface IGeometryDefEdit
+        Inherits IGeometryDef
+        WriteOnly Property GeometryType_2 As esriGeometryType
+        WriteOnly Property HasZ_2 As Boolean
+        WriteOnly Property HasM_2 As Boolean
+    End Interface
+    ''' <summary>The geometry of a shape field: its type and whether it has Z and M values.</summary>
     Public Class GeometryDef
-        Implements IGeometryDef, IClone
-        Public Property HasZ As Boolean Implements IGeometryDef.HasZ
-        Public Property HasM As Boolean Implements IGeometryDef.HasM
+        Implements IGeometryDefEdit, IClone
+        Public Property HasZ As Boolean Implements IGeometryDef.HasZ, IGeometryDefEdit.HasZ_2
+        Public Property HasM As Boolean Implements IGeometryDef.HasM, IGeometryDefEdit.HasM_2
+        Public Property GeometryType As esriGeometryType = esriGeometryType.esriGeometryPolygon Implements IGeometryDef.GeometryType, IGeometryDefEdit.GeometryType_2
         Public Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
         End Function
@@ -277,6 +296,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         Shadows Property Type As esriFieldType
         WriteOnly Property Name_2 As String
         WriteOnly Property Type_2 As esriFieldType
+        WriteOnly Property GeometryDef_2 As IGeometryDef
+        WriteOnly Property Length_2 As Integer
     End Interface
     ''' <summary>
     ''' A field: name, type and, for a shape field, its geometry. As a tool parameter's value
@@ -310,7 +331,9 @@ Namespace ESRI.ArcGIS.Geodatabase
                 m_type = value : TypeKnown = True
             End Set
         End Property
-        Public Property GeometryDef As IGeometryDef Implements IField.GeometryDef
+        Public Property GeometryDef As IGeometryDef Implements IField.GeometryDef, IFieldEdit.GeometryDef_2
+        ''' <summary>The width of a text field (0: the default).</summary>
+        Public Property Length As Integer Implements IFieldEdit.Length_2
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New FieldType()

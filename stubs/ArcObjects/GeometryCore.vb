@@ -56,7 +56,7 @@ Namespace ESRI.ArcGIS.Geometry
     End Interface
 
     ''' <summary>What every geometry shares: its spatial reference, Z awareness, emptiness, copying.</summary>
-    Public MustInherit Class GeometryBase
+    Partial Public MustInherit Class GeometryBase
         Implements IGeometry, IZAware, IClone
         Public Property SpatialReference As ISpatialReference Implements IGeometry.SpatialReference
         Public Property ZAware As Boolean Implements IZAware.ZAware

@@ -690,11 +690,12 @@ Namespace ESRI.ArcGIS.Geoprocessing
             Dim layer As ILayer = DecodeLayer(value)
             If TypeOf value Is DETin AndAlso TypeOf layer Is ITinLayer Then Return CType(layer, ITinLayer).Dataset
             If TypeOf value Is DERasterDataset AndAlso TypeOf layer Is RasterLayer Then Return CType(layer, RasterLayer).Dataset
+            If TypeOf value Is DEFeatureClass AndAlso TypeOf layer Is FeatureLayer Then Return CType(layer, FeatureLayer).FeatureClass
             Return layer
         End Function
         Public Sub DecodeFeatureLayer(pValue As IGPValue, ByRef ppFC As IFeatureClass, ByRef ppQF As IQueryFilter) Implements IGPUtilities.DecodeFeatureLayer
             Dim layer As IFeatureLayer = TryCast(DecodeLayer(pValue), IFeatureLayer)
-            ppFC = If(layer Is Nothing, Nothing, TryCast(layer.FeatureClass, IFeatureClass))
+            ppFC = If(layer Is Nothing, Nothing, layer.FeatureClass)
             ppQF = Nothing
         End Sub
 
@@ -708,7 +709,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
             If table IsNot Nothing AndAlso table.Fields IsNot Nothing AndAlso table.Fields.FieldCount > 0 Then Return table
             Dim shp As String = ShapefilePath(value.GetAsText())
             Dim fl As FeatureLayer = TryCast(FindLayer(value.GetAsText()), FeatureLayer)
-            If shp Is Nothing AndAlso fl IsNot Nothing AndAlso TypeOf fl.FeatureClass Is String Then shp = ShapefilePath(CStr(fl.FeatureClass))
+            If shp Is Nothing AndAlso fl IsNot Nothing AndAlso fl.FeatureClass IsNot Nothing Then shp = CType(fl.FeatureClass, FeatureClass).ShpPath
             If shp Is Nothing Then Return table
             Dim de As New DEFeatureClass()
             de.CatalogPath = shp

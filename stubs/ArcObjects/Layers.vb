@@ -175,24 +175,30 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
     End Class
 
-    ''' <summary>A feature layer over a shapefile, read with NetTopologySuite.</summary>
+    ''' <summary>A feature layer over a feature class (a shapefile).</summary>
     Public Class FeatureLayer
         Inherits LayerBase
         Implements IFeatureLayer
-        Public Features As New List(Of NetTopologySuite.Features.IFeature)
-        Private m_path As String
+        Private m_class As Geodatabase.FeatureClass
         Public Sub Open(path As String)
-            Features = NetTopologySuite.IO.Esri.Shapefile.ReadAllFeatures(path).Cast(Of NetTopologySuite.Features.IFeature)().ToList()
-            m_path = path
-            Name = IO.Path.GetFileNameWithoutExtension(path)
+            FeatureClass = Geodatabase.FeatureClass.Open(path)
+            If m_class Is Nothing Then Throw New FileNotFoundException("Shapefile not found", path)
         End Sub
-        Public Property FeatureClass(ParamArray args() As Object) As Object Implements IFeatureLayer.FeatureClass
+        Public Property FeatureClass As IFeatureClass Implements IFeatureLayer.FeatureClass
             Get
-                Return m_path
+                Return m_class
             End Get
-            Set(value As Object)
-                Open(CStr(value))
+            Set(value As IFeatureClass)
+                m_class = CType(value, Geodatabase.FeatureClass)
+                If m_class IsNot Nothing Then Name = m_class.AliasName
             End Set
+        End Property
+        ''' <summary>The shapes of the features, as NetTopologySuite geometries.</summary>
+        Public ReadOnly Property Features As List(Of NetTopologySuite.Geometries.Geometry)
+            Get
+                If m_class Is Nothing Then Return New List(Of NetTopologySuite.Geometries.Geometry)
+                Return m_class.Rows.Where(Function(r) r.Shape IsNot Nothing).Select(Function(r) NtsGeometry.ToNts(r.Shape)).ToList()
+            End Get
         End Property
         Public Property DataSourceType(ParamArray args() As Object) As Object Implements IFeatureLayer.DataSourceType
             Get
@@ -206,7 +212,7 @@ Namespace ESRI.ArcGIS.Carto
                 If Features.Count = 0 Then Return Nothing
                 Dim env As New NetTopologySuite.Geometries.Envelope()
                 For Each f In Features
-                    env.ExpandToInclude(f.Geometry.EnvelopeInternal)
+                    env.ExpandToInclude(f.EnvelopeInternal)
                 Next
                 Dim e As New Envelope()
                 e.PutCoords(env.MinX, env.MinY, env.MaxX, env.MaxY)
@@ -215,7 +221,7 @@ Namespace ESRI.ArcGIS.Carto
         End Property
         Public Overrides Sub DrawOn(g As Graphics, toScreen As Func(Of Double, Double, PointF))
             For Each f In Features
-                DrawGeometry(g, f.Geometry, toScreen)
+                DrawGeometry(g, f, toScreen)
             Next
         End Sub
         Private Shared Sub DrawGeometry(g As Graphics, geom As NetTopologySuite.Geometries.Geometry, toScreen As Func(Of Double, Double, PointF))
