@@ -130,24 +130,10 @@ Partial Public Class ETS_Core
         Dim kind As Integer = Array.FindIndex(codes, Function(k) String.Equals(StringTable.GetString(k), statistic, StringComparison.OrdinalIgnoreCase))
         If kind < 0 Then msg = " ETS_Core.FocalStatistics: unknown statistic " & statistic : Return Nothing
         Dim high As Boolean = sortOrder = StringTable.GetString(42673)
+        ' Where each statistic stands in Statistics' list; variety (the distinct values) is not there.
+        Dim pick As Integer() = {5, 9, 3, 8, 2, 6, 10, 4, 7, -1}
         Return Focal(raster, path, name, format, Math.Max(3, windowSize Or 1), msg, _
-            Function(centre, window)
-                Dim sorted = window.OrderBy(Function(v) v).ToList()
-                Dim counts = sorted.GroupBy(Function(v) v).ToList()
-                If high Then counts.Reverse()
-                Select Case kind
-                    Case 0 : Return window.Average()
-                    Case 1 : Return counts.OrderByDescending(Function(k) k.Count()).First().Key
-                    Case 2 : Return sorted.Last()
-                    Case 3 : Return sorted(If(high, sorted.Count \ 2, (sorted.Count - 1) \ 2))
-                    Case 4 : Return sorted.First()
-                    Case 5 : Return Math.Sqrt(window.Sum(Function(v) (v - window.Average()) ^ 2) / window.Count)
-                    Case 6 : Return counts.OrderBy(Function(k) k.Count()).First().Key
-                    Case 7 : Return sorted.Last() - sorted.First()
-                    Case 8 : Return window.Sum()
-                    Case Else : Return counts.Count
-                End Select
-            End Function)
+            Function(centre, window) If(pick(kind) < 0, window.Distinct().Count(), Statistics(window, 1, high)(pick(kind))))
     End Function
 
     ''' <summary>
