@@ -53,13 +53,11 @@ Public Class ZoneTests
         Assert.Equal(" 400 600", msg)
     End Sub
 
-    <Fact>
-    Public Sub ZonalStatisticsRunsThroughItsExecute()
+    ''' <summary>Runs the zonal statistics tool behind the licence gate on zones.shp and ids, writing zstats.shp.</summary>
+    Private Function RunZonal(overwrite As Boolean) As GPMessages
         Dim tool As IGPFunction = New FenlaNia.ETS_GPZonalStatistics()
         Dim values As IArray = tool.ParameterInfo
         Dim texts = {IO.Path.Combine(m_dir, "zones.shp"), IO.Path.Combine(m_dir, "ids"), IO.Path.Combine(m_dir, "zstats.shp"), ""}
-        Block("zones", 10)
-        Ids("ids")
         For i As Integer = 0 To values.Count - 1
             Dim p As IGPParameterEdit = CType(values.Element(i), IGPParameterEdit)
             p.Value = p.DataType.CreateValue(texts(i))
@@ -67,17 +65,27 @@ Public Class ZoneTests
         Dim messages As New GPMessages()
         RegistryHelper._valueSizes(5) = 5
         Try
-            tool.Execute(values, Nothing, New GPEnvironmentManager(), messages)
+            tool.Execute(values, Nothing, New GPEnvironmentManager() With {.OverwriteOutput = overwrite}, messages)
         Finally
             RegistryHelper._valueSizes(5) = 0
         End Try
-        Assert.Equal(esriGPMessageSeverity.esriGPMessageSeverityInformative, messages.MaxSeverity)
-        Dim out As IFeatureClass = FeatureClass.Open(texts(2))
+        Return messages
+    End Function
+
+    <Fact>
+    Public Sub ZonalStatisticsRunsThroughItsExecute()
+        Block("zones", 10)
+        Ids("ids")
+        Assert.Equal(esriGPMessageSeverity.esriGPMessageSeverityInformative, RunZonal(False).MaxSeverity)
+        Dim out As IFeatureClass = FeatureClass.Open(IO.Path.Combine(m_dir, "zstats.shp"))
         Dim row = Rows(out, "no output")(0)
         Dim stat As Func(Of Integer, Double) = Function(id) CDbl(row.Value(out.FindField(StringTable.GetString(id))))
         ' Cells 11, 12, 21, 22: count, area, minimum, maximum, mean, sum.
         Assert.Equal({4.0, 400, 11, 22, 16.5, 66}, {stat(42992), stat(43003), stat(43010), stat(43017), stat(43035), stat(43044)})
         Assert.Equal(10.0, CDbl(row.Value(out.FindField("HEIGHT"))))
+        ' An existing output is refused unless the environment allows overwriting.
+        Assert.Equal(esriGPMessageSeverity.esriGPMessageSeverityError, RunZonal(False).MaxSeverity)
+        Assert.Equal(esriGPMessageSeverity.esriGPMessageSeverityWarning, RunZonal(True).MaxSeverity)
     End Sub
 
     <Fact>

@@ -603,7 +603,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
 
         ''' <summary>
         ''' One message per parameter: an error for a required value that is empty, for an input
-        ''' dataset that does not exist, for a field its table lacks and for a value outside its domain.
+        ''' dataset that does not exist, for an output that exists when the environment does not
+        ''' allow overwriting, for a field its table lacks and for a value outside its domain.
         ''' </summary>
         Public Function InternalValidate(pParameters As IArray, pParamValues As IArray, updateValues As Boolean, honorDerivedFlag As Boolean, pEnvMgr As IGPEnvironmentManager) As IGPMessages Implements IGPUtilities.InternalValidate
             Dim messages As New GPMessages()
@@ -619,6 +620,9 @@ Namespace ESRI.ArcGIS.Geoprocessing
                     End If
                 ElseIf p.Direction = esriGPParameterDirection.esriGPParameterDirectionInput AndAlso IsDatasetType(value) AndAlso Not Exists(value) Then
                     msg = New GPMessage(esriGPMessageType.esriGPMessageTypeError, 732, p.DisplayName & ": dataset " & value.GetAsText() & " does not exist or is not supported.")
+                ElseIf p.Direction = esriGPParameterDirection.esriGPParameterDirectionOutput AndAlso IsDatasetType(value) AndAlso Exists(value) AndAlso
+                       Not (TypeOf pEnvMgr Is IGeoProcessorSettings AndAlso CType(pEnvMgr, IGeoProcessorSettings).OverwriteOutput) Then
+                    msg = New GPMessage(esriGPMessageType.esriGPMessageTypeError, 258, p.DisplayName & ": " & value.GetAsText() & " already exists.")
                 Else
                     If TypeOf value Is Field Then msg = CheckField(CType(value, Field), TryCast(p, GPParameter), pParameters, pParamValues)
                     If Not msg.IsError() AndAlso p.Domain IsNot Nothing Then
