@@ -283,12 +283,11 @@ Public Class ETS_GPCostAllocationRaster
                         m_inputraster.SetAsText(strName)
                     End If
                     Dim isValid As String = RasterHelpers.ETG_IsValidRasterName(strName, strRasterPath, strRasterName, strMsg, blnValue, True)
-                    ' "Valid path" passes silently. "Valid" is reported as an error here, while
-                    ' Execute treats the same result as an existing raster to delete before
-                    ' writing.
+                    ' A valid name (cFALSE) passes silently. An existing raster (vj(91207)) is
+                    ' reported as an error here, while Execute deletes it before writing.
                     Select Case isValid
-                        Case "Valid path"
-                        Case "Valid"
+                        Case cFALSE
+                        Case StringTable.vj(91207)
                             pGpMessages.ReplaceError(i, 2, StringTable.GetString(32697))
                         Case Else
                             pGpMessages.ReplaceError(i, 2, String.Concat(pParamo.Name, " parameter could not be validated: ", isValid))
@@ -385,7 +384,7 @@ Public Class ETS_GPCostAllocationRaster
                 ' An existing output raster is opened and deleted first. If it cannot be opened or
                 ' deleted, an error is added, but execution still continues to the allocation
                 ' step.
-                Case "Valid"
+                Case StringTable.vj(91207)
                     Dim pRasterDS As IRasterDataset = RasterOperations.ETG_OpenRasterDataset(pStrRasterPath, pstrRasterName)
 
                     If pRasterDS Is Nothing Then
@@ -401,7 +400,7 @@ Public Class ETS_GPCostAllocationRaster
                         End If
                     End If
 
-                Case "Valid path"
+                Case cFALSE
                 Case Else
                     message.AddError(2, isValid)
             End Select

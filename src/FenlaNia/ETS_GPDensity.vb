@@ -445,9 +445,9 @@ Public Class ETS_GPDensity
                         'See if Rastername is a GRID
                         sValid = RasterHelpers.ETG_IsValidRasterName(RName, sRPath1, srName1, sFormat1, bName, True)
                         Select Case sValid
-                            Case "True"
+                            Case cFALSE
 
-                            Case "False"
+                            Case StringTable.vj(91207)
                                 pGPMessages.ReplaceError(x, 2, "Output Raster Density File is an invalid GRID Name. It should be confomable to ArcGIS Standards for the type of work space.")
 
                             Case Else
@@ -565,12 +565,12 @@ Public Class ETS_GPDensity
             ' OverWrite is True so any pre-existing raster is deleted
             sMsg = RasterHelpers.ETG_IsValidRasterName(sOutRaster, sDirectory, sRName, sWorkspace, bName, True)
             Select Case sMsg
-                Case "True"
+                Case cFALSE
 
-                ' Here "False" means a raster of that name exists; it is opened and deleted so
-                ' that Density can write under the same name. Any text other than "True" or
-                ' "False" is itself the error text.
-                Case "False"
+                ' vj(91207) means a raster of that name exists; it is opened and deleted so
+                ' that Density can write under the same name. Any text other than these two
+                ' results is itself the error text.
+                Case StringTable.vj(91207)
                     'Delete the pre-existing Output raster
                     pNewDataset = RasterOperations.ETG_OpenRasterDataset(sDirectory, sRName)
                     If pNewDataset Is Nothing Then

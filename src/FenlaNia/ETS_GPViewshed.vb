@@ -337,9 +337,9 @@ Public Class ETS_GPViewshed
 
                         Dim sValidName As String = RasterHelpers.ETG_IsValidRasterName(rasterFullPath, sInputPath, sInputName, sInputWorkspaceType, bDeleteAllowed, True)
                         Select Case sValidName
-                            Case "Valid Raster Name"
+                            Case cFALSE
                                 'do nothing, all is good.
-                            Case "Valid Raster File"
+                            Case StringTable.vj(91207)
                                 ' At validation time an existing raster file for the output is an
                                 ' error, even though Execute would delete it.
                                 retVal.ReplaceError(i, 2, "File exists, Enter Valid Raster Name")
@@ -448,9 +448,9 @@ Public Class ETS_GPViewshed
             ' uses as the output location. It must run before that call.
             Dim sValidName As String = RasterHelpers.ETG_IsValidRasterName(sViewshedRaster, sInputPath, sInputName, sInputWorkspaceType, bDeleteAllowed, True)
             Select Case sValidName
-                Case "Valid Raster Name"
+                Case cFALSE
                     'do nothing, all is good.
-                Case "Valid Raster File"
+                Case StringTable.vj(91207)
                     pIRasterDataset = RasterOperations.ETG_OpenRasterDataset(sInputPath, sInputName)
                     ' Failures in this Select only add an error message. Execution goes on to read
                     ' the rest of the parameters and call ViewshedRaster.

@@ -239,8 +239,8 @@ Public Class ETS_GPVoronoi
 						End If
 						retVal = RasterHelpers.ETG_IsValidRasterName(strpipInputValue, sWS, GRName, sWSType, bl3d, True)
 						Select Case retVal
-							Case "Valid"
-							Case "Not a Raster Dataset"
+							Case cFALSE
+							Case StringTable.vj(91207)
 								' ReplaceError swaps out the message at the parameter's index. For
 								' "Valid", the message from InternalValidate stays as it is.
 								pGPMessages.ReplaceError(i, 2, "Not a Raster Dataset")
@@ -333,8 +333,8 @@ Public Class ETS_GPVoronoi
 			' only when the delete succeeds.
 			Dim retVal As String = RasterHelpers.ETG_IsValidRasterName(strOutsideVoronoiPolyMask, sws, GRName, sWSType, IsBD3, True)
 			Select Case retVal
-				Case "Valid"
-				Case "Not a Raster Dataset"
+				Case cFALSE
+				Case StringTable.vj(91207)
 					prds = RasterOperations.ETG_OpenRasterDataset(sws, GRName)
 
 					''
