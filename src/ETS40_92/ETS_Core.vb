@@ -234,12 +234,6 @@ Partial Public Class ETS_Core
 
 #Region "Esri TIN"
 
-    Public Function EsriTIN2Raster(ByVal tin As ITin, ByVal path As String, ByVal name As String, ByVal format As String, _
-                                   ByVal cellSize As Double, ByRef msg As String) As IRasterDataset2
-        msg = NoResult("EsriTIN2Raster")
-        Return Nothing
-    End Function
-
     Public Function SlopeFromEsriTin(ByVal tin As ITin, ByVal outFeatureClass As String, ByVal classBreaks As Object, _
                                      ByVal zInMeters As Boolean, ByRef msg As String) As IFeatureClass
         msg = NoResult("SlopeFromEsriTin")
@@ -248,13 +242,6 @@ Partial Public Class ETS_Core
 
     Public Function AspectFromEsriTin(ByVal tin As ITin, ByVal outFeatureClass As String, ByRef msg As String) As IFeatureClass
         msg = NoResult("AspectFromEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function InterpolateContoursEsriTin(ByVal tin As ITin, ByVal outFeatureClass As String, ByVal interval As Double, _
-                                               ByVal baseContour As Double, ByVal mode As Short, ByVal smooth As Boolean, _
-                                               ByRef msg As String) As IFeatureClass
-        msg = NoResult("InterpolateContoursEsriTin")
         Return Nothing
     End Function
 
@@ -308,22 +295,9 @@ Partial Public Class ETS_Core
 
 #Region "PolygonZ TIN (one triangle per PolygonZ feature)"
 
-    Public Function BuildETTin(ByVal features As IFeatureClass, ByVal outFeatureClass As String, ByVal heightField As String, _
-                               ByRef msg As String) As IFeatureClass
-        msg = NoResult("BuildETTin")
-        Return Nothing
-    End Function
-
     Public Function SlopeFromETTin(ByVal tin As IFeatureClass, ByVal outFeatureClass As String, ByVal classBreaks As Object, _
                                    ByVal degrees As Boolean, ByRef msg As String) As IFeatureClass
         msg = NoResult("SlopeFromETTin")
-        Return Nothing
-    End Function
-
-    Public Function InterpolateContoursETTin(ByVal tin As IFeatureClass, ByVal outFeatureClass As String, ByVal interval As Double, _
-                                             ByVal baseContour As Double, ByVal mode As Short, ByVal smooth As Boolean, _
-                                             ByRef msg As String) As IFeatureClass
-        msg = NoResult("InterpolateContoursETTin")
         Return Nothing
     End Function
 

@@ -178,11 +178,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property StandaloneTableCount(ParamArray args() As Object) As Object
         Property StandaloneTable(ParamArray args() As Object) As Object
     End Interface
-    Public Interface ITin
-    End Interface
-    Public Interface ITinWorkspace
-        Property IsTin(ParamArray args() As Object) As Object
-    End Interface
     Public Interface IWorkspace
         ReadOnly Property PathName As String
         Property DatasetNames(ParamArray args() As Object) As Object

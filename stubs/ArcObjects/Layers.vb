@@ -242,51 +242,33 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
     End Class
 
-    ''' <summary>
-    ''' A TIN layer over a TIN folder: tin.txt holds "NODES n" then n lines "x y z", and
-    ''' "TRIANGLES m" then m lines of three node indexes (from 0).
-    ''' </summary>
+    ''' <summary>A TIN layer over a TIN (a folder holding tin.txt), drawn as its triangles.</summary>
     Public Class TinLayer
         Inherits LayerBase
         Implements ITinLayer
-        Public Nodes As New List(Of Double())
-        Public Triangles As New List(Of Integer())
+        Private m_tin As Geodatabase.Tin
         Public Sub Open(folder As String)
-            Dim inv = Globalization.CultureInfo.InvariantCulture
-            Dim target As List(Of Double()) = Nothing
-            Dim section As String = ""
-            For Each line As String In File.ReadAllLines(Path.Combine(folder, "tin.txt"))
-                Dim p As String() = line.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
-                If p.Length = 0 Then Continue For
-                If Char.IsLetter(p(0)(0)) Then
-                    section = p(0).ToUpperInvariant()
-                ElseIf section = "NODES" Then
-                    Nodes.Add(p.Select(Function(s) Double.Parse(s, inv)).ToArray())
-                ElseIf section = "TRIANGLES" Then
-                    Triangles.Add(p.Select(Function(s) Integer.Parse(s, inv)).ToArray())
-                End If
-            Next
-            Name = Path.GetFileName(folder.TrimEnd("/"c, "\"c))
+            Dataset = Geodatabase.Tin.Open(folder)
+            If m_tin Is Nothing Then Throw New FileNotFoundException("TIN not found", folder)
         End Sub
         Public Property Dataset(ParamArray args() As Object) As Object Implements ITinLayer.Dataset
             Get
-                Return Me
+                Return m_tin
             End Get
             Set(value As Object)
+                m_tin = CType(value, Geodatabase.Tin)
+                If m_tin IsNot Nothing Then Name = m_tin.Name
             End Set
         End Property
         Public Overrides ReadOnly Property Extent As IEnvelope
             Get
-                If Nodes.Count = 0 Then Return Nothing
-                Dim e As New Envelope()
-                e.PutCoords(Nodes.Min(Function(n) n(0)), Nodes.Min(Function(n) n(1)), Nodes.Max(Function(n) n(0)), Nodes.Max(Function(n) n(1)))
-                Return e
+                Return If(m_tin Is Nothing OrElse m_tin.NodeCount = 0, Nothing, m_tin.Extent)
             End Get
         End Property
         Public Overrides Sub DrawOn(g As Graphics, toScreen As Func(Of Double, Double, PointF))
-            For Each t In Triangles
-                Dim pts As PointF() = t.Select(Function(i) toScreen(Nodes(i)(0), Nodes(i)(1))).ToArray()
-                g.DrawPolygon(Pens.SteelBlue, pts)
+            If m_tin Is Nothing Then Return
+            For Each t In m_tin.Triangles.Where(Function(x) x.IsInsideDataArea)
+                g.DrawPolygon(Pens.SteelBlue, Enumerable.Range(0, 3).Select(Function(i) toScreen(t.Node(i).X, t.Node(i).Y)).ToArray())
             Next
         End Sub
     End Class
