@@ -102,6 +102,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>The feature class of a shapefile (its .shp path); Nothing when there is none.</summary>
         Public Shared Function Open(shp As String) As FeatureClass
             If Not File.Exists(shp) Then Return Nothing
+            If MultiPatchFile.IsMultiPatch(shp) Then Return OpenMultiPatch(shp)
             Using reader = Shapefile.OpenRead(shp)
                 Dim st As ShpType = reader.ShapeType
                 Dim type As esriGeometryType = If(st.IsPoint(), esriGeometryType.esriGeometryPoint, If(st.IsMultiPoint(), esriGeometryType.esriGeometryMultipoint,
@@ -121,6 +122,28 @@ Namespace ESRI.ArcGIS.Geodatabase
                     Next
                     fc.Rows.Add(row)
                 End While
+                Return fc
+            End Using
+        End Function
+        ''' <summary>A multipatch shapefile: the shapes from MultiPatchFile, the attributes from the .dbf.</summary>
+        Private Shared Function OpenMultiPatch(shp As String) As FeatureClass
+            Dim shapes As List(Of MultiPatch) = MultiPatchFile.Read(shp)
+            Using reader As New DbfReader(Path.ChangeExtension(shp, ".dbf"), Text.Encoding.UTF8)
+                Dim fields As Fields = BaseFields(esriGeometryType.esriGeometryMultiPatch, True, False)
+                For Each f As Dbf.Fields.DbfField In reader.Fields
+                    fields.AddField(New Field(f.Name, FieldTypeOf(f)) With {.Length = f.Length})
+                Next
+                Dim fc As New FeatureClass(shp, fields, esriGeometryType.esriGeometryMultiPatch)
+                Dim deleted As Boolean
+                For Each shape In shapes
+                    If Not reader.Read(deleted) Then Exit For
+                    Dim row As Feature = fc.NewRow()
+                    row.Shape = shape
+                    For i As Integer = 0 To reader.Fields.Count - 1
+                        row.Values(i + 2) = reader.Fields(i).Value
+                    Next
+                    If Not deleted Then fc.Rows.Add(row)
+                Next
                 Return fc
             End Using
         End Function
@@ -177,6 +200,19 @@ Namespace ESRI.ArcGIS.Geodatabase
                 End Select
             Next
             If dbf.Count = 0 Then dbf.Add(New Dbf.Fields.DbfNumericInt32Field("Id"))
+            If m_shapeType = esriGeometryType.esriGeometryMultiPatch Then
+                MultiPatchFile.Write(ShpPath, Rows.Select(Function(r) r.Shape).ToList())
+                Using writer As New DbfWriter(Path.ChangeExtension(ShpPath, ".dbf"), dbf, Text.Encoding.UTF8)
+                    For Each row In Rows
+                        For i As Integer = 0 To dbf.Count - 1
+                            Dim v As Object = If(i + 2 < row.Values.Length, row.Values(i + 2), Nothing)
+                            writer.Fields(i).Value = If(v Is Nothing OrElse IsDBNull(v), Nothing, ConvertFor(writer.Fields(i), v))
+                        Next
+                        writer.Write()
+                    Next
+                End Using
+                Return
+            End If
             Using writer = Shapefile.OpenWrite(ShpPath, New Shapefiles.Writers.ShapefileWriterOptions(st, dbf.ToArray()))
                 For Each row In Rows
                     writer.Geometry = NtsGeometry.ToNts(row.Shape)
@@ -349,6 +385,122 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_class.Save()
         End Sub
     End Class
+
+    ''' <summary>
+    ''' The .shp and .shx of a multipatch shapefile (shape type 31), which NetTopologySuite does not
+    ''' read or write: each shape's parts written as outer rings with Z; triangle strips and fans
+    ''' read back as one ring per triangle.
+    ''' </summary>
+    Friend Module MultiPatchFile
+        Public Function IsMultiPatch(shp As String) As Boolean
+            Using r As New BinaryReader(File.OpenRead(shp))
+                r.BaseStream.Position = 32
+                Return r.BaseStream.Length >= 100 AndAlso r.ReadInt32() = 31
+            End Using
+        End Function
+        Private Function BigEndian(v As Integer) As Integer
+            Dim b As Byte() = BitConverter.GetBytes(v)
+            System.Array.Reverse(b)
+            Return BitConverter.ToInt32(b, 0)
+        End Function
+
+        Public Function Read(shp As String) As List(Of MultiPatch)
+            Dim list As New List(Of MultiPatch)
+            Using r As New BinaryReader(File.OpenRead(shp))
+                r.BaseStream.Position = 100
+                While r.BaseStream.Position + 8 <= r.BaseStream.Length
+                    r.ReadInt32()
+                    Dim size As Long = 2L * BigEndian(r.ReadInt32()), start As Long = r.BaseStream.Position
+                    Dim mp As New MultiPatch() With {.ZAware = True}
+                    If r.ReadInt32() = 31 Then
+                        r.ReadBytes(32)
+                        Dim nParts As Integer = r.ReadInt32(), nPoints As Integer = r.ReadInt32()
+                        Dim starts = Enumerable.Range(0, nParts).Select(Function(i) r.ReadInt32()).Concat({nPoints}).ToArray()
+                        Dim types = Enumerable.Range(0, nParts).Select(Function(i) r.ReadInt32()).ToArray()
+                        Dim xy = Enumerable.Range(0, nPoints).Select(Function(i) New Double() {r.ReadDouble(), r.ReadDouble()}).ToArray()
+                        r.ReadBytes(16)
+                        Dim z = Enumerable.Range(0, nPoints).Select(Function(i) r.ReadDouble()).ToArray()
+                        For p As Integer = 0 To nParts - 1
+                            Dim pts = Enumerable.Range(starts(p), starts(p + 1) - starts(p)).Select(Function(i) Vtx.Make(xy(i)(0), xy(i)(1), z(i))).ToList()
+                            If types(p) <= 1 Then
+                                ' A strip or a fan: one closed ring per triangle.
+                                For i As Integer = 2 To pts.Count - 1
+                                    Dim a As Vtx = If(types(p) = 0, pts(i - 2), pts(0))
+                                    mp.Parts.Add(New Ring() With {.Pts = New List(Of Vtx) From {a, pts(i - 1), pts(i), a}})
+                                Next
+                            Else
+                                mp.Parts.Add(New Ring() With {.Pts = pts})
+                            End If
+                        Next
+                    End If
+                    list.Add(mp)
+                    r.BaseStream.Position = start + size
+                End While
+            End Using
+            Return list
+        End Function
+
+        ''' <summary>Writes the shapes (multipatches; any other shape as a null shape) and the index.</summary>
+        Public Sub Write(shp As String, shapes As List(Of IGeometry))
+            Dim records As New List(Of Byte())
+            Dim box As Double() = {Double.MaxValue, Double.MaxValue, Double.MinValue, Double.MinValue, Double.MaxValue, Double.MinValue}
+            For Each g In shapes
+                Using ms As New MemoryStream(), w As New BinaryWriter(ms)
+                    Dim mp As MultiPatch = TryCast(g, MultiPatch)
+                    Dim parts = If(mp Is Nothing, New List(Of List(Of Vtx)), mp.Parts.Where(Function(q) q.Pts.Count > 0).Select(Function(q) q.Pts).ToList())
+                    Dim all = parts.SelectMany(Function(q) q).ToList()
+                    If all.Count = 0 Then
+                        w.Write(0)
+                    Else
+                        Dim zs = all.Select(Function(v) If(Double.IsNaN(v.Z), 0, v.Z)).ToList()
+                        w.Write(31)
+                        For Each d In {all.Min(Function(v) v.X), all.Min(Function(v) v.Y), all.Max(Function(v) v.X), all.Max(Function(v) v.Y)}
+                            w.Write(d)
+                        Next
+                        w.Write(parts.Count) : w.Write(all.Count)
+                        Dim at As Integer = 0
+                        For Each q In parts
+                            w.Write(at) : at += q.Count
+                        Next
+                        For Each q In parts
+                            w.Write(2)
+                        Next
+                        For Each v In all
+                            w.Write(v.X) : w.Write(v.Y)
+                        Next
+                        w.Write(zs.Min()) : w.Write(zs.Max())
+                        For Each zv In zs
+                            w.Write(zv)
+                        Next
+                        box = {Math.Min(box(0), all.Min(Function(v) v.X)), Math.Min(box(1), all.Min(Function(v) v.Y)), Math.Max(box(2), all.Max(Function(v) v.X)),
+                               Math.Max(box(3), all.Max(Function(v) v.Y)), Math.Min(box(4), zs.Min()), Math.Max(box(5), zs.Max())}
+                    End If
+                    records.Add(ms.ToArray())
+                End Using
+            Next
+            If box(0) > box(2) Then box = New Double(5) {}
+            Using shpW As New BinaryWriter(File.Create(shp)), shxW As New BinaryWriter(File.Create(Path.ChangeExtension(shp, ".shx")))
+                Header(shpW, 50 + records.Sum(Function(x) 4 + x.Length \ 2), box)
+                Header(shxW, 50 + 4 * records.Count, box)
+                Dim offset As Integer = 50
+                For i As Integer = 0 To records.Count - 1
+                    shxW.Write(BigEndian(offset)) : shxW.Write(BigEndian(records(i).Length \ 2))
+                    shpW.Write(BigEndian(i + 1)) : shpW.Write(BigEndian(records(i).Length \ 2)) : shpW.Write(records(i))
+                    offset += 4 + records(i).Length \ 2
+                Next
+            End Using
+        End Sub
+        Private Sub Header(w As BinaryWriter, words As Integer, box As Double())
+            w.Write(BigEndian(9994))
+            For i As Integer = 1 To 5
+                w.Write(0)
+            Next
+            w.Write(BigEndian(words)) : w.Write(1000) : w.Write(31)
+            For Each d In {box(0), box(1), box(2), box(3), box(4), box(5), 0.0, 0.0}
+                w.Write(d)
+            Next
+        End Sub
+    End Module
 
     Public Class QueryFilter
         Implements IQueryFilter

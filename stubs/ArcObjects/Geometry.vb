@@ -437,6 +437,26 @@ Found:
     Public Class PolygonClass
         Inherits Polygon
     End Class
+
+    Public Interface IMultiPatch
+        Inherits IGeometry
+    End Interface
+    ''' <summary>A multipatch: 3D faces, each part a closed ring with Z (a triangle or a face).</summary>
+    Public Class MultiPatch
+        Inherits MultiPartCurve
+        Implements IMultiPatch
+        Friend Overrides Function NewPart() As PointsCurve
+            Return New Ring()
+        End Function
+        Public Overrides ReadOnly Property GeometryType As esriGeometryType
+            Get
+                Return esriGeometryType.esriGeometryMultiPatch
+            End Get
+        End Property
+    End Class
+    Public Class MultiPatchClass
+        Inherits MultiPatch
+    End Class
 #End Region
 
 #Region "Spatial references"

@@ -66,6 +66,10 @@ Namespace ESRI.ArcGIS.Geometry
                 Next
                 If shell IsNot Nothing Then polys.Add(Factory.CreatePolygon(shell, holes.ToArray()))
                 Return If(polys.Count = 1, CType(polys(0), Nts.Geometry), Factory.CreateMultiPolygon(polys.ToArray()))
+            ElseIf TypeOf g Is MultiPatch Then
+                ' Its footprint: the union of its faces seen from above.
+                Dim faces = CType(g, MultiPatch).Parts.Where(Function(r) r.Pts.Count >= 3).Select(Function(r) CType(Factory.CreatePolygon(Coords(r.Pts, True)), Nts.Geometry)).ToList()
+                Return NetTopologySuite.Operation.Union.UnaryUnionOp.Union(faces.Select(Function(f) If(f.IsValid, f, f.Buffer(0))).ToList())
             ElseIf TypeOf g Is MultiPartCurve OrElse TypeOf g Is SinglePartCurve Then
                 Dim lines = CType(g, CurveBase).PartLists().Where(Function(l) l.Count >= 2).Select(Function(l) Factory.CreateLineString(Coords(l, False))).ToArray()
                 Return If(lines.Length = 1, CType(lines(0), Nts.Geometry), Factory.CreateMultiLineString(lines))
