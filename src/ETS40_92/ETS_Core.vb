@@ -228,163 +228,6 @@ Partial Public Class ETS_Core
 
 #End Region
 
-#Region "Raster to features"
-
-#End Region
-
-#Region "Esri TIN"
-
-    Public Function SlopeFromEsriTin(ByVal tin As ITin, ByVal outFeatureClass As String, ByVal classBreaks As Object, _
-                                     ByVal zInMeters As Boolean, ByRef msg As String) As IFeatureClass
-        msg = NoResult("SlopeFromEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function AspectFromEsriTin(ByVal tin As ITin, ByVal outFeatureClass As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("AspectFromEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function FeaturesTo3DEsriTin(ByVal features As IFeatureClass, ByVal tin As ITin, ByVal outFeatureClass As String, _
-                                        ByVal useZ As Boolean, ByRef msg As String) As IFeatureClass
-        msg = NoResult("FeaturesTo3DEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function VolumeOfEsriTin(ByVal tin As ITin, ByVal level As Double, ByRef minZ As Double, ByRef maxZ As Double, _
-                                    ByRef volume As Double, ByRef surfaceArea As Double, ByRef msg As String) As Boolean _
-                                    Implements _ETS_Core.VolumeOfEsriTin
-        minZ = 0 : maxZ = 0 : volume = 0 : surfaceArea = 0
-        msg = NoResult("VolumeOfEsriTin")
-        Return False
-    End Function
-
-    Public Function VolumeOfPolygonsEsriTin(ByVal polygons As IFeatureClass, ByVal tin As ITin, ByVal outFeatureClass As String, _
-                                            ByVal level As Double, ByVal levelField As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("VolumeOfPolygonsEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function CutFillEsriTin(ByVal polygons As IFeatureClass, ByVal tin As ITin, ByVal outFeatureClass As String, _
-                                   ByVal level As Double, ByVal levelField As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("CutFillEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function PolygonToMultipatchEsriTin(ByVal polygons As IFeatureClass, ByVal tin As ITin, ByVal outFeatureClass As String, _
-                                               ByRef msg As String) As IFeatureClass
-        msg = NoResult("PolygonToMultipatchEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function Polygon3DCharsEsriTin(ByVal polygons As IFeatureClass, ByVal tin As ITin, ByVal outFeatureClass As String, _
-                                          ByRef msg As String) As IFeatureClass
-        msg = NoResult("Polygon3DCharsEsriTin")
-        Return Nothing
-    End Function
-
-    Public Function VisibilityEsriTin(ByVal tin As ITin, ByVal observers As IFeatureClass, ByVal targets As IFeatureClass, _
-                                      ByVal outFeatureClass As String, ByVal observerField As String, ByVal targetField As String, _
-                                      ByVal useCurvature As Boolean, ByVal refraction As Double, ByVal radius As Double, _
-                                      ByRef msg As String) As IFeatureClass
-        msg = NoResult("VisibilityEsriTin")
-        Return Nothing
-    End Function
-
-#End Region
-
-#Region "PolygonZ TIN (one triangle per PolygonZ feature)"
-
-    Public Function SlopeFromETTin(ByVal tin As IFeatureClass, ByVal outFeatureClass As String, ByVal classBreaks As Object, _
-                                   ByVal degrees As Boolean, ByRef msg As String) As IFeatureClass
-        msg = NoResult("SlopeFromETTin")
-        Return Nothing
-    End Function
-
-    Public Function FeaturesTo3DETTin(ByVal features As IFeatureClass, ByVal tin As IFeatureClass, ByVal outFeatureClass As String, _
-                                      ByVal useZ As Boolean, ByRef msg As String) As IFeatureClass
-        msg = NoResult("FeaturesTo3DETTin")
-        Return Nothing
-    End Function
-
-    Public Function VolumeOfETTin(ByVal tin As IFeatureClass, ByVal level As Double, ByRef minZ As Double, ByRef maxZ As Double, _
-                                  ByRef volume As Double, ByRef surfaceArea As Double, ByRef msg As String) As Boolean
-        minZ = 0 : maxZ = 0 : volume = 0 : surfaceArea = 0
-        msg = NoResult("VolumeOfETTin")
-        Return False
-    End Function
-
-    Public Function VolumeOfPolygonsETTin(ByVal polygons As IFeatureClass, ByVal tin As IFeatureClass, ByVal outFeatureClass As String, _
-                                          ByVal level As Double, ByVal levelField As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("VolumeOfPolygonsETTin")
-        Return Nothing
-    End Function
-
-    Public Function CutFillETTin(ByVal polygons As IFeatureClass, ByVal tin As IFeatureClass, ByVal outFeatureClass As String, _
-                                 ByVal level As Double, ByVal levelField As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("CutFillETTin")
-        Return Nothing
-    End Function
-
-    Public Function PolygonToMultipatchETTin(ByVal polygons As IFeatureClass, ByVal tin As IFeatureClass, ByVal outFeatureClass As String, _
-                                             ByRef msg As String) As IFeatureClass Implements _ETS_Core.PolygonToMultipatchETTin
-        msg = NoResult("PolygonToMultipatchETTin")
-        Return Nothing
-    End Function
-
-    Public Function Polygon3DCharsETTin(ByVal polygons As IFeatureClass, ByVal tin As IFeatureClass, ByVal outFeatureClass As String, _
-                                        ByRef msg As String) As IFeatureClass
-        msg = NoResult("Polygon3DCharsETTin")
-        Return Nothing
-    End Function
-
-    Public Function VisibilityETTin(ByVal tin As IFeatureClass, ByVal observers As IFeatureClass, ByVal targets As IFeatureClass, _
-                                    ByVal outFeatureClass As String, ByVal observerField As String, ByVal targetField As String, _
-                                    ByVal useCurvature As Boolean, ByVal refraction As Double, ByVal radius As Double, _
-                                    ByRef msg As String) As IFeatureClass
-        msg = NoResult("VisibilityETTin")
-        Return Nothing
-    End Function
-
-#End Region
-
-#Region "3D features"
-
-    Public Function MultipatchToPolygon(ByVal multipatches As IFeatureClass, ByVal outFeatureClass As String, ByRef msg As String) As IFeatureClass
-        msg = NoResult("MultipatchToPolygon")
-        Return Nothing
-    End Function
-
-    Public Function OffsetZ(ByVal features As IFeatureClass, ByVal outFeatureClass As String, ByVal offset As Double, _
-                            ByRef msg As String) As IFeatureClass
-        msg = NoResult("OffsetZ")
-        Return Nothing
-    End Function
-
-    Public Function MultiplyZ(ByVal features As IFeatureClass, ByVal outFeatureClass As String, ByVal factor As Double, _
-                              ByRef msg As String) As IFeatureClass
-        msg = NoResult("MultiplyZ")
-        Return Nothing
-    End Function
-
-    Public Function PolylineZCharacteristics(ByVal polylines As IFeatureClass, ByVal flag As Boolean, ByVal outFeatureClass As String, _
-                                             ByVal lowPointsA As Integer, ByVal lowPointsB As Integer, _
-                                             ByVal thresholdDistance As Double, ByRef msg As String) As IFeatureClass
-        msg = NoResult("PolylineZCharacteristics")
-        Return Nothing
-    End Function
-
-    Public Function SplitPolylinesZBySlope(ByVal polylines As IFeatureClass, ByVal outFeatureClass As String, ByVal upSlopeCount As Integer, _
-                                           ByVal downSlopeCount As Integer, ByVal minDownSlope As Double, ByVal frame As Boolean, _
-                                           ByVal outPointFeatureClass As String, ByRef pointFeatures As IFeatureClass, _
-                                           ByRef msg As String) As IFeatureClass
-        pointFeatures = Nothing
-        msg = NoResult("SplitPolylinesZBySlope")
-        Return Nothing
-    End Function
-
-#End Region
-
 #Region "Grid helpers"
 
     ''' <summary>The no-data value of the rasters the members write.</summary>
@@ -608,6 +451,41 @@ Partial Public Class ETS_Core
             Next
         Next
         Return cover
+    End Function
+
+    ''' <summary>
+    ''' The triangles of a surface, each as its three corners {x, y, z}: an Esri TIN (its triangles
+    ''' inside the data area) or a PolygonZ TIN feature class (the first three vertices of each
+    ''' feature). Nothing, with the reason in msg, when the surface gives no triangle.
+    ''' </summary>
+    Private Shared Function SurfaceTriangles(ByVal surface As Object, ByVal member As String, ByRef msg As String) As List(Of Double()())
+        Dim list As New List(Of Double()())
+        If TypeOf surface Is ITinAdvanced Then
+            Dim tin As ITinAdvanced = surface
+            For i As Integer = 1 To tin.TriangleCount
+                Dim t As ITinTriangle = tin.GetTriangle(i)
+                If t.IsInsideDataArea Then list.Add(Enumerable.Range(0, 3).Select(Function(k) New Double() {t.Node(k).X, t.Node(k).Y, t.Node(k).Z}).ToArray())
+            Next
+        ElseIf TypeOf surface Is IFeatureClass Then
+            For Each f As IFeature In ReadFeatures(surface)
+                Dim pc As IPointCollection = TryCast(f.Shape, IPointCollection)
+                If pc IsNot Nothing AndAlso pc.PointCount >= 3 Then list.Add(Enumerable.Range(0, 3).Select(Function(k) New Double() {pc.Point(k).X, pc.Point(k).Y, pc.Point(k).Z}).ToArray())
+            Next
+        End If
+        If list.Count = 0 Then msg = " ETS_Core." & member & ": the surface has no triangles" : Return Nothing
+        Return list
+    End Function
+
+    ''' <summary>The height at x, y on the triangle holding the point (edges included); NaN off the triangles.</summary>
+    Private Shared Function HeightOn(ByVal triangles As List(Of Double()()), ByVal x As Double, ByVal y As Double) As Double
+        For Each t In triangles
+            Dim d As Double = (t(1)(0) - t(0)(0)) * (t(2)(1) - t(0)(1)) - (t(2)(0) - t(0)(0)) * (t(1)(1) - t(0)(1))
+            If d = 0 Then Continue For
+            Dim l1 As Double = ((t(1)(0) - x) * (t(2)(1) - y) - (t(2)(0) - x) * (t(1)(1) - y)) / d
+            Dim l2 As Double = ((t(2)(0) - x) * (t(0)(1) - y) - (t(0)(0) - x) * (t(2)(1) - y)) / d
+            If l1 >= -0.000000001 AndAlso l2 >= -0.000000001 AndAlso 1 - l1 - l2 >= -0.000000001 Then Return l1 * t(0)(2) + l2 * t(1)(2) + (1 - l1 - l2) * t(2)(2)
+        Next
+        Return Double.NaN
     End Function
 
     ''' <summary>The rise eastward per map unit of a 3x3 window (Horn).</summary>
