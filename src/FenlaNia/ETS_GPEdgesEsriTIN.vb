@@ -254,17 +254,17 @@ Public Class ETS_GPEdgesEsriTIN
                                 pFields = pFieldsEdit
                                 ' Each field is added only if the name is not already present, so
                                 ' the field names stay unique.
-                                pcount = pFieldsEdit.FindField("#")
+                                pcount = pFieldsEdit.FindField("Length")
                                 If pcount = -1 Then
                                     pField = New Field
-                                    pField.Name = "#"
+                                    pField.Name = "Length"
                                     pField.Type = esriFieldType.esriFieldTypeDouble
                                     pFieldsEdit.AddField(pField)
                                 End If
-                                pcount = pFieldsEdit.FindField("$")
+                                pcount = pFieldsEdit.FindField("Length3D")
                                 If pcount = -1 Then
                                     pField = New Field
-                                    pField.Name = "$"
+                                    pField.Name = "Length3D"
                                     pField.Type = esriFieldType.esriFieldTypeDouble
                                     pFieldsEdit.AddField(pField)
                                 End If

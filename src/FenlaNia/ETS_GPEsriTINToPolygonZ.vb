@@ -506,7 +506,7 @@ Public Class ETS_GPEsriTINToPolygonZ
 
             ' On failure this returns Nothing and fills quietErrorMsg with the reason, which is
             ' passed into the error and the log.
-            BoundaryFC = PathSettings.ET_TIN_To_Shapefile_polygons_Z(tinName, spatialreference, outPutFCName, rotationangle, sunaltitude, quietErrorMsg)
+            BoundaryFC = PathSettings.ET_TIN_To_Shapefile_polygons_Z(System.IO.Path.Combine(CType(theInputTin, IDataset).Workspace.PathName, tinName), spatialreference, outPutFCName, rotationangle, sunaltitude, quietErrorMsg)
 
             ' The failure path writes the same closing entry as the success path, so every started
             ' run ends with one.

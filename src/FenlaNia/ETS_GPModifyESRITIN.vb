@@ -402,7 +402,7 @@ Namespace FenlaNia
                 If TypeOf gvar Is IGPVariable Then
                     gvar = m_gpUtils.UnpackGPValue(gvar)
                 End If
-                If gvar.DataType.Name = "Tin Layer Type" Then
+                If gvar.DataType.Name = "Tin Type" Then
                     ' The dataset is opened only when the value exists; otherwise TinInPath stays
                     ' empty and SR stays Nothing.
                     If Not m_gpUtils.Exists(gvar) = False Then
@@ -412,7 +412,7 @@ Namespace FenlaNia
                         InGeoDS = xTin
                         SR = InGeoDS.SpatialReference
                     End If
-                ElseIf gvar.DataType.Name = "Tin Type" Then
+                ElseIf gvar.DataType.Name = "Tin Layer Type" Then
                     Dim tinLayer As ITinLayer
                     tinLayer = CType(m_gpUtils.DecodeLayer(gvar), ITinLayer)
                     InTin = CType(tinLayer.Dataset, IDataset)
