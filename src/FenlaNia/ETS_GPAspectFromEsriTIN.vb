@@ -233,8 +233,8 @@ Public Class ETS_GPAspectFromEsriTIN
                             Dim outParam As IGPValue = inClone.Clone
                             'Cast the new value as a table and assign the new fields to the output value
                             Dim outPolygon As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = CType(outParam, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
-                            ' Downstream tools see the output described as a point feature class.
-                            outPolygon.ShapeType = esriGeometryType.esriGeometryPoint
+                            ' Downstream tools see the output described as a polygon feature class (its triangles).
+                            outPolygon.ShapeType = esriGeometryType.esriGeometryPolygon
                             Dim outTable As ESRI.ArcGIS.Geodatabase.IDETable = CType(outPolygon, ESRI.ArcGIS.Geodatabase.IDETable)
                             ' The output schema holds only the single string field added above.
                             outTable.Fields = CType(fieldsEdit, ESRI.ArcGIS.Geodatabase.IFields)

@@ -278,9 +278,9 @@ Public Class ETS_GPSlopeFromEsriTIN
                         derivedValue = CType(cloneTable.Clone, IGPValue)
 
                         featureClass = CType(derivedValue, IDEFeatureClass)
-                        ' The derived schema always describes point features with a single string
+                        ' The derived schema always describes polygon features with a single string
                         ' field, whatever the output path.
-                        featureClass.ShapeType = esriGeometryType.esriGeometryPoint
+                        featureClass.ShapeType = esriGeometryType.esriGeometryPolygon
                         derivdedoutputtable = CType(featureClass, IDETable)
                         derivdedoutputtable.Fields = CType(fieldsEdit, IFields)
                         derivedValue = CType(derivdedoutputtable, IGPValue)

@@ -251,7 +251,7 @@ Public Class ETS_GPSlopeFromPolygonZTIN
                             Dim clonedValue As IGPValue = CType(AddValue.Clone, IGPValue)
 
                             Dim fc As IDEFeatureClass = CType(clonedValue, IDEFeatureClass)
-                            fc.ShapeType = esriGeometryType.esriGeometryPoint
+                            fc.ShapeType = esriGeometryType.esriGeometryPolygon
 
                             Dim t As IDETable = CType(fc, IDETable)
                             t.Fields = CType(afields, IFields)
@@ -348,12 +348,12 @@ References:
             ' A whitespace-only path counts as no file. If the file yields no breaks, the defaults
             ' for the chosen unit are used instead of failing.
             If Len(Trim(ClassbreaksTable)) > 0 Then
-                aResullt = ClassBreaksTools.ET_GetClassBreaks(ClassbreaksTable, bDegrees)
+                aResullt = ClassBreaksTools.ET_GetClassBreaks(ClassbreaksTable, Not bDegrees)
                 If aResullt Is Nothing Then
-                    aResullt = ClassBreaksTools.ET_GetDefaultClassBreaks(bDegrees)
+                    aResullt = ClassBreaksTools.ET_GetDefaultClassBreaks(Not bDegrees)
                 End If
             Else
-                aResullt = ClassBreaksTools.ET_GetDefaultClassBreaks(bDegrees)
+                aResullt = ClassBreaksTools.ET_GetDefaultClassBreaks(Not bDegrees)
             End If
 
             ' Call slope creation function

@@ -9,7 +9,7 @@ Imports SurfaceTools
 Namespace FenlaNia
 
 ''' <summary>
-''' Geoprocessing tool that computes area and volume figures for a TIN input at a given cell factor
+''' Geoprocessing tool that computes area and volume figures for a TIN input at a given level
 ''' and writes them to a text result file.
 ''' </summary>
 Public Class ETS_GPVolumeOfEsriTIN
@@ -124,8 +124,8 @@ Public Class ETS_GPVolumeOfEsriTIN
                 pParameters.Add(pParameter)
 
 
-                ' Parameter 2 is the cell factor; Execute reads it as text and converts it to
-                ' Double.
+                ' Parameter 2 is the level (named cell factor below); Execute reads it as text and
+                ' converts it to Double.
                 pParameter = New GPParameter
                 pParameter.DataType = New GPDoubleType
                 pParameter.Value = New GPDouble
@@ -302,6 +302,7 @@ Public Class ETS_GPVolumeOfEsriTIN
                 Exit Sub
             End If
 
+            ' The figures come back as minimum Z, maximum Z, volume and surface area, whatever the names.
             Dim bResult As Boolean = DirectCast(AppGlobals.CoreEngine, _ETS_Core).VolumeOfEsriTin(pTin, dCellFactor, dGridArea, dTotVol, dNoDataVol, dMinVal, strMsg)
 
             ' The output file is touched only when the volume call reports success; on failure

@@ -316,7 +316,8 @@ Public Class ETS_GPVolumeOfPolygonZTIN
             Call LogModule.ET_WriteLogEntry(StringTable.GetString(31887), Me.DisplayName, True)
 
             Dim creatingNewFile As Boolean
-            ' These four results are filled in by VolumeOfETTin and stay 0 if it fails.
+            ' VolumeOfETTin fills these four in as minimum Z, maximum Z, volume and surface area
+            ' (whatever their names say); they stay 0 if it fails.
             Dim VolumeArray As Double = 0
             Dim SurfaceArea As Double = 0
             Dim PerimeterLength As Double = 0
@@ -341,8 +342,8 @@ Public Class ETS_GPVolumeOfPolygonZTIN
                 Dim textFile As FileInfo
 
                 textFile = New FileInfo(outCSVFileName)
-                ' Both branches write the same block: the Z reference, surface area, volume, slope
-                ' area, perimeter, then a closing line. Each successful run adds one block to the
+                ' Both branches write the same block: the Z reference, maximum Z, minimum Z, surface
+                ' area, volume, then a closing line. Each successful run adds one block to the
                 ' file.
                 If (textFile.Exists() = False) Then
 
