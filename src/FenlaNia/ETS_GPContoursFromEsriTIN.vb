@@ -223,7 +223,7 @@ Public Class ETS_GPContoursFromEsriTIN
                             Dim pClone As IClone = CType(inVal, IClone)
                             Dim pGPVar As IGPValue = CType(pClone.Clone, IGPValue)
                             pFClass = CType(pGPVar, IDEFeatureClass)
-                            pFClass.ShapeType = esriGeometryType.esriGeometryPoint
+                            pFClass.ShapeType = esriGeometryType.esriGeometryPolyline
                             Dim pTable As IDETable = CType(pFClass, IDETable)
                             pTable.Fields = fieldsEdit
 

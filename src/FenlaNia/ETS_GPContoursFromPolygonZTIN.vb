@@ -270,7 +270,7 @@ Public Class ETS_GPContoursFromPolygonZTIN
                                 pDEFC = pCloneValue
                                 ' The geometry type of the output schema is set here, before the
                                 ' fields are attached.
-                                pDEFC.ShapeType = esriGeometryType.esriGeometryPoint
+                                pDEFC.ShapeType = esriGeometryType.esriGeometryPolyline
                                 pTable = pDEFC
                                 pTable.Fields = pNewFields
                                 pCloneValue = pTable
