@@ -385,7 +385,7 @@ Partial Public Class ETS_Core
     ''' type, with Z values when hasZ, and after FID and Shape the fields given as pairs of name and
     ''' esriFieldType. Nothing, with the reason in msg, when it exists already or can't be made.
     ''' </summary>
-    Private Shared Function NewFeatureClass(ByVal fullName As String, ByVal type As esriGeometryType, ByVal hasZ As Boolean, ByRef msg As String, _
+    Friend Shared Function NewFeatureClass(ByVal fullName As String, ByVal type As esriGeometryType, ByVal hasZ As Boolean, ByRef msg As String, _
                                             ByVal ParamArray fields() As Object) As IFeatureClass
         Try
             If IO.Path.DirectorySeparatorChar = "/"c Then fullName = fullName.Replace("\"c, "/"c)

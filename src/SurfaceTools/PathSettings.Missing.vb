@@ -481,36 +481,8 @@ Partial Module PathSettings
     ''' </summary>
     Private Function ET_NewFeatureClass(ByVal sFullName As String, ByVal eType As esriGeometryType, ByVal bHasZ As Boolean, ByRef sMsg As String, _
                                         ByVal sMember As String, ByVal ParamArray pFields() As Object) As IFeatureClass
-        Try
-            If String.IsNullOrEmpty(sFullName) Then sMsg = ET_Reason(sMember, "no output name") : Return Nothing
-            If IO.Path.DirectorySeparatorChar = "/"c Then sFullName = sFullName.Replace("\"c, "/"c)
-            Dim sName As String = IO.Path.GetFileName(sFullName)
-            Dim pWorkspace As IFeatureWorkspace = CType(CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory"), IWorkspaceFactory).OpenFromFile(IO.Path.GetDirectoryName(sFullName), 0)
-            If CType(pWorkspace, IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, sName) Then
-                sMsg = ET_Reason(sMember, "the feature class " & sFullName & " exists already")
-                Return Nothing
-            End If
-            Dim pFieldsEdit As IFieldsEdit = New Fields
-            Dim pShape As IFieldEdit = New Field
-            Dim pGeometryDef As IGeometryDefEdit = New GeometryDef
-            pGeometryDef.GeometryType_2 = eType
-            pGeometryDef.HasZ_2 = bHasZ
-            pShape.Name_2 = "Shape"
-            pShape.Type_2 = esriFieldType.esriFieldTypeGeometry
-            pShape.GeometryDef_2 = pGeometryDef
-            pFieldsEdit.AddField(pShape)
-            For i As Integer = 0 To pFields.Length - 2 Step 2
-                Dim pField As IFieldEdit = New Field
-                pField.Name_2 = CStr(pFields(i))
-                pField.Type_2 = CType(pFields(i + 1), esriFieldType)
-                pFieldsEdit.AddField(pField)
-            Next
-            sMsg = String.Empty
-            Return pWorkspace.CreateFeatureClass(sName, pFieldsEdit, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        Catch ex As Exception
-            sMsg = ET_Reason(sMember, "the feature class " & sFullName & " could not be created: " & ex.Message)
-            Return Nothing
-        End Try
+        If String.IsNullOrEmpty(sFullName) Then sMsg = ET_Reason(sMember, "no output name") : Return Nothing
+        Return ETS40_92.ETS_Core.NewFeatureClass(sFullName, eType, bHasZ, sMsg, pFields)
     End Function
 
     ''' <summary>A node as a point with Z.</summary>

@@ -93,7 +93,7 @@ Partial Module PathSettings
             Dim kind As String = StringTable.GetString(31474), height As String = StringTable.GetString(33988)
             Dim fields As New List(Of Object) From {kind, esriFieldType.esriFieldTypeString, height, esriFieldType.esriFieldTypeDouble}
             If bAddUniqueID Then fields.AddRange({ET_PZNodeIDField, esriFieldType.esriFieldTypeDouble})
-            Dim pFC As IFeatureClass = ET_PZNewFeatureClass(sOutput, esriGeometryType.esriGeometryPoint, True, member, sMsg, fields.ToArray())
+            Dim pFC As IFeatureClass = ET_NewFeatureClass(sOutput, esriGeometryType.esriGeometryPoint, True, sMsg, member, fields.ToArray())
             If pFC Is Nothing Then Return Nothing
             If bSaveTempFiles AndAlso ET_PZWriteNodes(s, ET_PZBeside(sOutput, "_nodes"), True, False, False, member, sMsg) Is Nothing Then Return Nothing
             Dim near As List(Of HashSet(Of Integer)) = s.Neighbours()
@@ -179,7 +179,7 @@ Partial Module PathSettings
                 End If
                 pFeature = pCursorIn.NextFeature()
             Loop
-            Dim pFC As IFeatureClass = ET_PZNewFeatureClass(sOutput, esriGeometryType.esriGeometryPolygon, True, member, sMsg, ET_PZFieldPairs(s.Fields, Nothing))
+            Dim pFC As IFeatureClass = ET_NewFeatureClass(sOutput, esriGeometryType.esriGeometryPolygon, True, sMsg, member, ET_PZFieldPairs(s.Fields, Nothing))
             If pFC Is Nothing Then Return Nothing
             Dim pCursor As IFeatureCursor = pFC.Insert(True)
             For t As Integer = 0 To s.Triangles.Count - 1
@@ -287,7 +287,7 @@ Partial Module PathSettings
                 End If
                 If iType > 0 Then lines.Add(New Integer() {e(0), e(1), iType})
             Next
-            Dim pFC As IFeatureClass = ET_PZNewFeatureClass(sOutput, esriGeometryType.esriGeometryPolyline, bCheckZ, member, sMsg, ET_PZEdgeTypeField, esriFieldType.esriFieldTypeInteger)
+            Dim pFC As IFeatureClass = ET_NewFeatureClass(sOutput, esriGeometryType.esriGeometryPolyline, bCheckZ, sMsg, member, ET_PZEdgeTypeField, esriFieldType.esriFieldTypeInteger)
             If pFC Is Nothing Then Return Nothing
             Dim pCursor As IFeatureCursor = pFC.Insert(True)
             For Each iType In lines.Select(Function(l) l(2)).Distinct().ToList()
@@ -449,43 +449,6 @@ Partial Module PathSettings
         End Function
     End Class
 
-    ''' <summary>
-    ''' A new feature class at the full path given (a shapefile in an existing folder) of the
-    ''' geometry type, with Z when bHasZ, and after FID and Shape the fields given as pairs of name
-    ''' and esriFieldType. Nothing, with the reason in sMsg, when it exists already or can't be made.
-    ''' </summary>
-    Private Function ET_PZNewFeatureClass(ByVal sFullName As String, ByVal eType As esriGeometryType, ByVal bHasZ As Boolean, _
-                                          ByVal member As String, ByRef sMsg As String, ByVal ParamArray fields() As Object) As IFeatureClass
-        Try
-            If IO.Path.DirectorySeparatorChar = "/"c Then sFullName = sFullName.Replace("\"c, "/"c)
-            Dim sName As String = IO.Path.GetFileName(sFullName)
-            Dim pWS As IFeatureWorkspace = CType(CreateObject("esriDataSourcesFile.ShapefileWorkspaceFactory"), IWorkspaceFactory).OpenFromFile(IO.Path.GetDirectoryName(sFullName), 0)
-            If CType(pWS, IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, sName) Then
-                sMsg = " PathSettings." & member & ": the feature class " & sFullName & " exists already"
-                Return Nothing
-            End If
-            Dim pFields As IFieldsEdit = New Fields
-            Dim pShape As IFieldEdit = New Field
-            Dim pDef As IGeometryDefEdit = New GeometryDef
-            pDef.GeometryType_2 = eType
-            pDef.HasZ_2 = bHasZ
-            pShape.Name_2 = "Shape"
-            pShape.Type_2 = esriFieldType.esriFieldTypeGeometry
-            pShape.GeometryDef_2 = pDef
-            pFields.AddField(pShape)
-            For i As Integer = 0 To fields.Length - 2 Step 2
-                Dim pField As IFieldEdit = New Field
-                pField.Name_2 = CStr(fields(i))
-                pField.Type_2 = CType(fields(i + 1), esriFieldType)
-                pFields.AddField(pField)
-            Next
-            sMsg = String.Empty
-            Return pWS.CreateFeatureClass(sName, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        Catch ex As Exception
-            sMsg = " PathSettings." & member & ": the feature class " & sFullName & " could not be created: " & ex.Message
-            Return Nothing
-        End Try
-    End Function
 
     ''' <summary>The attribute fields (not the FID or shape) as name and type pairs, after the pairs given first.</summary>
     Private Function ET_PZFieldPairs(ByVal pFields As IFields, ByVal first As Object()) As Object()
@@ -516,7 +479,7 @@ Partial Module PathSettings
                                      ByVal member As String, ByRef sMsg As String) As IFeatureClass
         Dim fields As New List(Of Object) From {ET_PZNodeIDField, esriFieldType.esriFieldTypeDouble}
         If bHeight Then fields.AddRange({ET_PZNodeZField, esriFieldType.esriFieldTypeDouble})
-        Dim pFC As IFeatureClass = ET_PZNewFeatureClass(sOutput, esriGeometryType.esriGeometryPoint, bZ, member, sMsg, fields.ToArray())
+        Dim pFC As IFeatureClass = ET_NewFeatureClass(sOutput, esriGeometryType.esriGeometryPoint, bZ, sMsg, member, fields.ToArray())
         If pFC Is Nothing Then Return Nothing
         Dim pCursor As IFeatureCursor = pFC.Insert(True)
         For n As Integer = 0 To s.Nodes.Count - 1
@@ -541,7 +504,7 @@ Partial Module PathSettings
                                FenlaNiaGPRes40_92.ETS_Resources.ID_CDID_F_N, esriFieldType.esriFieldTypeDouble, _
                                FenlaNiaGPRes40_92.ETS_Resources.ID_PLL_F_N, esriFieldType.esriFieldTypeString, _
                                FenlaNiaGPRes40_92.ETS_Resources.ID_PID_F_N, esriFieldType.esriFieldTypeDouble}
-        Dim pFC As IFeatureClass = ET_PZNewFeatureClass(sOutput, esriGeometryType.esriGeometryPolyline, bZ, member, sMsg, If(bCopy, ET_PZFieldPairs(s.Fields, own), own))
+        Dim pFC As IFeatureClass = ET_NewFeatureClass(sOutput, esriGeometryType.esriGeometryPolyline, bZ, sMsg, member, If(bCopy, ET_PZFieldPairs(s.Fields, own), own))
         If pFC Is Nothing Then Return Nothing
         Dim pCursor As IFeatureCursor = pFC.Insert(True)
         For i As Integer = 0 To edges.Count - 1
