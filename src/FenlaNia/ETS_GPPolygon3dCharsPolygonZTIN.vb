@@ -366,14 +366,12 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN : Implements IGPFunction
             Dim pLogFile As String = String.Empty
             Call LogModule.ET_WriteLogEntry(StringTable.GetString(31887), IGPFunction_DisplayName, True)
 
-            ' The feature availability check applies only when this sum of
-            ' RegistryHelper._valueSizes entries equals 10; for any other sum the run goes on
-            ' without it.
-            If ((2 * RegistryHelper._valueSizes(5) + RegistryHelper._valueSizes(2) + RegistryHelper._valueSizes(9)) = 10) Then
-                If GeoUtilities.IsFeatureAvailable(StringTable.GetString(208)) = False Then
-                    LogModule.ET_WriteLogEntry(StringTable.GetString(31898), IGPFunction_DisplayName, True)
-                    Exit Sub
-                End If
+            ' Unless this sum of RegistryHelper._valueSizes entries is 10, the feature availability
+            ' notice is shown and the run stops here, as in the other tools.
+            If ((2 * RegistryHelper._valueSizes(5) + RegistryHelper._valueSizes(2) + RegistryHelper._valueSizes(9)) <> 10) Then
+                GeoUtilities.IsFeatureAvailable(StringTable.GetString(208))
+                LogModule.ET_WriteLogEntry(StringTable.GetString(31898), IGPFunction_DisplayName, True)
+                Exit Sub
             End If
 
             foutFC = AppGlobals.CoreEngine.Polygon3DCharsETTin(pinLayerFC, pinLayerTin, pFC, pLogFile)

@@ -354,7 +354,7 @@ Public Class ETS_GPPolylineZChars
                             clone = m_pGPValue
                             Dim OutputFeatClass As IGPValue = clone.Clone
                             Dim curGPFC As IDEFeatureClass = OutputFeatClass
-                            curGPFC.ShapeType = esriGeometryType.esriGeometryPolygon
+                            curGPFC.ShapeType = esriGeometryType.esriGeometryPolyline
                             Dim outputset As IDETable = curGPFC
                             outputset.Fields = outputFields
                             OutputFeatClass = outputset

@@ -444,7 +444,7 @@ Namespace FenlaNia
                                     pCloneInputFC = m_gpValue
                                     pOutputFCClone = pCloneInputFC.Clone
                                     pOutputFC = pOutputFCClone
-                                    pOutputFC.ShapeType = esriGeometryType.esriGeometryPolygon
+                                    pOutputFC.ShapeType = esriGeometryType.esriGeometryPolyline
                                     pOutputDS = pOutputFC
                                     pOutputDS.Fields = pInputFields
 

@@ -200,7 +200,7 @@ Namespace FenlaNia
                     gpParam.ControlCLSID = pClassID
                     gpParameters.Add(gpParam)
 
-                    ' 6 Create OES Fields Optional 
+                    ' 6 Consider earth curvature Optional 
                     gpParam = New GPParameterClass
                     gpParam.DataType = New GPBooleanType
                     gpParam.Value = New GPBoolean
@@ -211,7 +211,7 @@ Namespace FenlaNia
                     gpParam.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeOptional
                     gpParameters.Add(gpParam)
 
-                    ' 7 Observer Offset Optional 
+                    ' 7 Refraction coefficient Optional 
                     gpParam = New GPParameterClass
                     gpParam.DataType = New GPDoubleType
                     gpParam.Value = New GPDouble
@@ -222,7 +222,7 @@ Namespace FenlaNia
                     gpParam.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeOptional
                     gpParameters.Add(gpParam)
 
-                    ' 8 Radius of Interest Optional 
+                    ' 8 Earth radius (radio-wave k) factor Optional 
                     gpParam = New GPParameterClass
                     gpParam.DataType = New GPDoubleType
                     gpParam.Value = New GPDouble
@@ -488,7 +488,7 @@ Namespace FenlaNia
                 End If
                 sUniqueIDField1 = m_inValue.GetAsText
 
-                'CreateUniqueIDField
+                'Consider earth curvature
                 pParam = m_paramInfo.Element(6)
                 m_inValue = pParam.Value
                 If (TypeOf m_inValue Is IGPVariable) Then
@@ -499,22 +499,22 @@ Namespace FenlaNia
                 Dim pGPValCreateUniqueIDField As IGPBoolean = CType(m_inValue, IGPBoolean)
                 bCreateUniqueIDField = pGPValCreateUniqueIDField.Value
 
-                ' Observer offset parameter
+                ' Refraction coefficient parameter
                 pParam = m_paramInfo.Element(7)
                 m_inValue = pParam.Value
                 If (TypeOf m_inValue Is IGPVariable) Then
                     m_inValue = m_gpUtilities.UnpackGPValue(m_inValue)
                 End If
-                ' An empty offset falls back to 0.13, in the units passed on to VisibilityETTin.
+                ' An empty coefficient falls back to 0.13, the refraction passed on to VisibilityETTin.
                 If m_inValue.IsEmpty Then
-                    dumObsOffset = 0.13   ' Default value for Observer Offset
+                    dumObsOffset = 0.13   ' Default value for the refraction coefficient
                 Else
                     ' CDbl parses with the current culture. Text that is not a number throws and
                     ' ends up in the Catch below.
                     dumObsOffset = CDbl(m_inValue.GetAsText)
                 End If
 
-                ' Sight radius of interest parameter
+                ' Earth radius factor parameter
                 pParam = m_paramInfo.Element(8)
                 m_inValue = pParam.Value
                 If (TypeOf m_inValue Is IGPVariable) Then
