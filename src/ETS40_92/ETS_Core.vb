@@ -14,19 +14,11 @@ Namespace ETS40_92
 ''' the reason in msg, which the callers append to their error message and log entry.
 ''' </summary>
 ''' <remarks>
-''' The raster surface members compute on the grid (Grid helpers at the end). A member not
-''' written yet reports that it gave no result.
+''' The raster surface members are here, with the helpers the others share (grids, features,
+''' surface triangles); the other members are in the partial files ETS_Core.*.vb by subject.
 ''' </remarks>
 Partial Public Class ETS_Core
     Implements _ETS_Core
-
-    ''' <summary>
-    ''' The text a member leaves in msg when it gives no result; it names the member, so the
-    ''' caller's message tells which call failed.
-    ''' </summary>
-    Private Shared Function NoResult(ByVal member As String) As String
-        Return " ETS_Core." & member & ": no result"
-    End Function
 
 #Region "Raster surface analysis"
 

@@ -15,16 +15,7 @@ Namespace SurfaceTools
 ''' </remarks>
 Partial Module PathSettings
 
-    ''' <summary>
-    ''' The reason left in the message argument by a routine that gave no result.
-    ''' </summary>
-    Private Function ET_NoResult(ByVal sMember As String) As String
-        Dim sMsg As String = " PathSettings." & sMember & ": no result"
-        LogModule.ET_WriteLogEntry(sMsg, sMember, False)
-        Return sMsg
-    End Function
-
-    ''' <summary>The reason a routine gave no result, naming the routine, logged as ET_NoResult does.</summary>
+    ''' <summary>The reason a routine gave no result, naming the routine; it is also logged.</summary>
     Private Function ET_Reason(ByVal sMember As String, ByVal sWhy As String) As String
         Dim sMsg As String = " PathSettings." & sMember & ": " & sWhy
         LogModule.ET_WriteLogEntry(sMsg, sMember, False)
