@@ -204,14 +204,15 @@ Public Class Wizard
         linHeader.SetBounds(0, HeaderHeight - 2, w, 2)
         linButtons.SetBounds(0, hAll - ButtonBarHeight, w, 2)
 
-        Dim y As Integer = hAll - ButtonBarHeight + (ButtonBarHeight - ButtonHeight) \ 2 + 1
-        Dim x As Integer = w - 8 - ButtonWidth
+        ' The buttons' own sizes are used: the form's font scaling may have changed them.
+        Dim y As Integer = hAll - ButtonBarHeight + (ButtonBarHeight - cmdCancel.Height) \ 2 + 1
+        Dim x As Integer = w - 8 - cmdCancel.Width
         cmdCancel.Location = New System.Drawing.Point(x, y)
-        x -= ButtonWidth + Gap
+        x -= cmdFinish.Width + Gap
         cmdFinish.Location = New System.Drawing.Point(x, y)
-        x -= ButtonWidth + Gap
+        x -= cmdNext.Width + Gap
         cmdNext.Location = New System.Drawing.Point(x, y)
-        x -= ButtonWidth
+        x -= cmdBack.Width
         cmdBack.Location = New System.Drawing.Point(x, y)
         cmdHelp.Location = New System.Drawing.Point(8, y)
 

@@ -94,9 +94,9 @@ Public Class frmETG_RasterCalc
             MsgBox(StringTable.vj(87155), MsgBoxStyle.OkOnly, StringTable.vj(208))
             Me.Close()
         Else
-            ' A count below one only warns. The dialog closes only when the collection itself is
-            ' Nothing or empty.
-            If reportNumberOfRasters < 1 Then
+            ' Layers left out of the list only warn. The dialog closes only when the collection
+            ' itself is Nothing or empty.
+            If reportNumberOfRasters >= 1 Then
                 MsgBox(StringTable.vj(87214), MsgBoxStyle.OkOnly)
             End If
             If hRasterLayers.Count = 0 Then

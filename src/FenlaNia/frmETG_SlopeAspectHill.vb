@@ -197,9 +197,9 @@ Public Class frmETG_SlopeAspectHill
             End If
 
             If m_sFun = GeneralFunctions.g_sSlope Then
-                ' bUseShp is reused here. For slope it holds the Degrees choice (True = degrees,
-                ' False = percent rise) and overwrites the value from name validation.
-                bUseShp = DegreesOption.Checked
+                ' bUseShp is reused here. For slope it holds the Percent Rise choice (True =
+                ' percent rise, False = degrees) and overwrites the value from name validation.
+                bUseShp = PercentOption.Checked
                 pGeoDs = AppGlobals.CoreEngine.SlopeRaster(pRast, sFormat, sRName, sOPFolder, bUseShp, sMsgPart)
             ElseIf m_sFun = GeneralFunctions.g_sAspect Then
                 pGeoDs = AppGlobals.CoreEngine.AspectRaster(pRast, sFormat, sRName, sOPFolder, sMsgPart)

@@ -606,7 +606,7 @@ Partial Module LayerFunctions
     ''' error.
     ''' </summary>
     Public Function ET_GfenlaNiaLayers(ByVal pTyp As String, Optional ByVal bVis As Boolean = False, _
-                                        Optional ByVal lInvalidCount As Integer = 0) As Collection
+                                        Optional ByRef lInvalidCount As Integer = 0) As Collection
         Dim iPixType As Short
         Dim bIsVis As Boolean
         Dim bValid As Boolean

@@ -335,6 +335,7 @@ Partial Class WizardForm
         Me.Controls.Add(Me._grpGo)
         Me.Controls.Add(Me._grpHelp)
         Me.Controls.Add(Me._pnlHelp)
+        Me.KeyPreview = True
         Me.MinimizeBox = False
         Me.Name = "WizardForm"
         Me.ShowInTaskbar = False
