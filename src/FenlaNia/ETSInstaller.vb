@@ -48,7 +48,14 @@ Namespace FenlaNia
       Dim regAsm As RegistrationServices = New RegistrationServices
       ' SetCodeBase records the assembly's file path for COM. Registering also runs each class's
       ' ComRegisterFunction, which adds the ArcMap category entries.
-      Dim result As Boolean = regAsm.RegisterAssembly(Me.GetType.Assembly, AssemblyRegistrationFlags.SetCodeBase)
+      Dim result As Boolean
+      Try
+         result = regAsm.RegisterAssembly(Me.GetType.Assembly, AssemblyRegistrationFlags.SetCodeBase)
+      Catch ex As NotImplementedException
+         ' Mono registers nothing for COM and calls no ComRegisterFunction, so the classes' register
+         ' functions are called as registration calls them.
+         result = ESRI.ArcGIS.ADF.CATIDs.ComponentCategory.RegisterClasses(Me.GetType.Assembly)
+      End Try
    End Sub
 
    Public Overrides Sub Uninstall(ByVal savedState As System.Collections.IDictionary)
@@ -56,7 +63,12 @@ Namespace FenlaNia
       Dim regAsm As RegistrationServices = New RegistrationServices
       ' Unregistering runs each ComUnregisterFunction, which removes the category entries before
       ' the COM entries go.
-      regAsm.UnregisterAssembly(Me.GetType.Assembly)
+      Try
+         regAsm.UnregisterAssembly(Me.GetType.Assembly)
+      Catch ex As NotImplementedException
+         ' As in Install: under Mono the classes' unregister functions are called directly.
+         ESRI.ArcGIS.ADF.CATIDs.ComponentCategory.UnregisterClasses(Me.GetType.Assembly)
+      End Try
    End Sub
 End Class
 End Namespace

@@ -240,7 +240,7 @@ Public NotInheritable Class ETS_DrawCrossSecLine
                 End If
                 pEle = pGraphicCon.Next
             Loop
-            SurfaceLayerTools.ETS_Break(pLine, "")
+            SurfaceLayerTools.ETS_Break(pLine, StringTable.GetString(47629))
         Catch ex As System.Exception
             MsgBox("" & ex.Message)
             Dim sSource As String = ex.Message & GeoUtilities.ET_GetVerString()

@@ -102,7 +102,7 @@ Public NotInheritable Class ETS_DrawVisTarget
     ''' <summary>
     ''' Evaluated on every query, so it reflects the current view and profile state. The tool is
     ''' enabled only when the active view is a map, a profile name is set and its layer type is not
-    ''' "Background". If a profile form is open, it must also be showing "2DCrossSection".
+    ''' "Background". If a profile form is open, it must also be the line-of-sight window.
     ''' </summary>
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
@@ -120,7 +120,7 @@ Public NotInheritable Class ETS_DrawVisTarget
                         bEnabled = False
                     ElseIf Not ProfileForm Is Nothing Then
                         If Not ProfileForm.IsDisposed() Then
-                            If ProfileForm.DisplayType = "2DCrossSection" Then
+                            If ProfileForm.DisplayType = StringTable.GetString(46723) Then
                                 bEnabled = True
                             Else
                                 bEnabled = False
@@ -169,7 +169,7 @@ Public NotInheritable Class ETS_DrawVisTarget
             Me.m_ActiveView = m_Map
 
             'Delete old visibility target graphics from map
-            ETS_DeleteGraphicElements(cetVISTAR, True, False)
+            ETS_DeleteGraphicElements(StringTable.GetString(48256), True, False)
 
             'Define the first point of the line
             EndPoint = m_ActiveView.ScreenDisplay.DisplayTransformation.ToMapPoint(X, Y)
@@ -178,7 +178,7 @@ Public NotInheritable Class ETS_DrawVisTarget
             EndPoint.SpatialReference = m_Map.SpatialReference
 
             'Define and draw the visibilityTarget symbol at the defined location
-            ETS_DrawVisibilitySymbol(EndPoint, cetVISTAR)
+            ETS_DrawVisibilitySymbol(EndPoint, StringTable.GetString(48256))
 
             'Draw the line from the start point to the visibilityTarget if it has a length
             If Not StartPoint Is Nothing Then
@@ -189,7 +189,7 @@ Public NotInheritable Class ETS_DrawVisTarget
                     ' A target placed exactly on the observer point gives a zero-length line,
                     ' which is not drawn.
                     If Test_pline.Length > 0 Then
-                        ET_DrawProfileLine(Test_pline, "2DCrossSection")
+                        ET_DrawProfileLine(Test_pline, StringTable.GetString(46723))
                     End If
                 End If
             End If

@@ -313,7 +313,7 @@ Public NotInheritable Class ETS_PointOnSurface
     ''' <summary>
     ''' Suitability is checked again only while an edit session is open.
     ''' </summary>
-    Private Sub RefreshEditSuitability()
+    Private Sub RefreshEditSuitability() Handles m_pEditorEvents.OnCurrentLayerChanged
         Try
             If m_isEditing Then
                 m_canAddPoints = ElementDrawing.ETS_IsSuitableAll(StringTable.vj(49766))
@@ -322,7 +322,7 @@ Public NotInheritable Class ETS_PointOnSurface
             Dim pCre As System.Exception = ex
         End Try
     End Sub
-    Private Sub EditorStartEditing()
+    Private Sub EditorStartEditing() Handles m_pEditorEvents.OnStartEditing
         Try
             m_isEditing = True
             m_canAddPoints = ElementDrawing.ETS_IsSuitableAll(StringTable.vj(49766))

@@ -467,7 +467,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
     End Sub
 
 #Region "Is Suitable function"
-    Private Sub UpdateSuitable()
+    Private Sub UpdateSuitable() Handles m_pEditorEvents.OnCurrentLayerChanged
         Try
 
             If isListening Then
@@ -478,7 +478,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
         End Try
     End Sub
 
-    Private Sub StartListening()
+    Private Sub StartListening() Handles m_pEditorEvents.OnStartEditing
         Try
 
             isListening = True
@@ -488,7 +488,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
         End Try
     End Sub
 
-    Private Sub StopListening(ByVal enable As Boolean)
+    Private Sub StopListening(ByVal enable As Boolean) Handles m_pEditorEvents.OnStopEditing
         Try
 
             isListening = False

@@ -158,7 +158,7 @@ Public NotInheritable Class ETS_ProfileGraphic
                                     End Select
                             End Select
                         Case Else
-                            Select Case pSurfaceLayers.Count
+                            Select Case AppGlobals.SelectedIndex
                                 Case 0
                                     m_enabled = False
                                 Case Else
@@ -404,7 +404,7 @@ Public NotInheritable Class ETS_ProfileGraphic
     ''' Only an element carrying the active-graphic marker updates the profile. Unmarked elements
     ''' and elements whose CustomProperty is Nothing are ignored.
     ''' </summary>
-    Private Sub ET_CheckTemporaryGraphic(ByVal pElem As IElement)
+    Private Sub ET_CheckTemporaryGraphic(ByVal pElem As IElement) Handles m_pGraphicsContainerEvents.ElementUpdated
         Dim pEleProp As IElementProperties2, pCustomPropertyObject As Object
         Dim strCustomPropertyValue As String
 

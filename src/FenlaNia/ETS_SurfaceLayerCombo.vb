@@ -99,8 +99,8 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
                     ' The hook is kept in m_App, which the map reconciliation later casts to
                     ' IApplication to reach the focus map.
                     m_App = hook
-                    AppGlobals.Session.m_mxDoc = m_mxDoc
                     SetUpDocumentEvents()
+                    AppGlobals.Session.m_mxDoc = m_mxDoc
                     SetUpMapEvents()
 
                     AppGlobals.Session.m_ArcGISApplication = hook
@@ -365,6 +365,8 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
                         End If
                     Next
 
+                    ' The layer list shows the names as they now are.
+                    If Not AppGlobals.ProfileForm.IsDisposed Then AppGlobals.ProfileForm.ProfileTree.BuildList()
                 End If
             End If
 

@@ -34,7 +34,7 @@ Public Class frmBuildTINWizard_Old
         ' the wizard still opens.
         fls = LayerFunctions.ET_GetProjectedFL(modETPF.ETPF_FeatureLayer.Surface_Layers_ALL, selProjection)
 
-        If Not selProjection Then
+        If selProjection Then
             MsgBox(modETPF.ETPF_MsgBox.MissingProjectedCRS)
         End If
 

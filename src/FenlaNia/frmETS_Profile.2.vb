@@ -317,11 +317,13 @@ Partial Public Class frmETS_Profile
 
 
                         cControl.removeProfile(prName)
+                        ProfileTree.BuildList()
                         Return True
                     End If
                 Else
                     'layer löschen
                     cControl.removeProfile(prName)
+                    ProfileTree.BuildList()
                     Return True
                 End If
             End If

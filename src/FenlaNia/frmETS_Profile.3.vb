@@ -150,7 +150,7 @@ Partial Public Class frmETS_Profile
 
     Private Sub AddSurface(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbAddSurface.Click
         Try
-            Dim cSurfaceLayers As Collection = ET_GfenlaNiaLayers("RASTER_SURFACE", False, 0)
+            Dim cSurfaceLayers As Collection = ET_GfenlaNiaLayers("RASTER_TIN", False, 0)
             Dim cAvailableSurfaces As New List(Of String)
             'Check that there are actually surface layers in the ArcGIS session
             If cSurfaceLayers Is Nothing Then
@@ -230,7 +230,7 @@ Partial Public Class frmETS_Profile
 
     Private Sub AddLayer(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbAddLayer.Click
         Try
-            Dim cLayers As Collection = ET_GetFeatureLayers("FEATURE", False)
+            Dim cLayers As Collection = ET_GetFeatureLayers("ET_All", False)
             If cLayers Is Nothing Then
                 Dim tResult As MsgBoxResult = MsgBox("ERR_NO_LAYER_SPATIAL_ADJ")
                 Exit Sub
@@ -248,7 +248,7 @@ Partial Public Class frmETS_Profile
             ' layer that already has a profile, and that layer is left out of the layer list
             ' below.
             For Each item As layerDef In cControl.colNames
-                If item.pType = "SURFACE_TYPE" Then
+                If item.pType = "Est" Then
                     sExistingProfiles.Add(item.pName)
                 Else
                     sProfiles.Add(item.pName)
@@ -307,9 +307,9 @@ Partial Public Class frmETS_Profile
 
                         nProfile.NameField = sNameField
                         If pFeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon Then
-                            nProfile.Type = "POLYGON_INTERSECTION"
+                            nProfile.Type = "Area"
                         ElseIf pFeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline Then
-                            nProfile.Type = "LINE_INTERSECTION"
+                            nProfile.Type = "PtS"
                         End If
                         nProfile.Source = sSource
                         nProfile.Surface = sSurface
@@ -385,7 +385,7 @@ Partial Public Class frmETS_Profile
                 ' Only surface entries are offered as fields to write. Layer-based profiles are
                 ' never listed.
                 For Each ldef As layerDef In cControl.colNames
-                    If ldef.pType = "SURFACE_TYPE" Then
+                    If ldef.pType = "Est" Then
                         sList.lbFields.Items.Add(ldef.pName)
                     End If
                 Next
@@ -409,7 +409,7 @@ Partial Public Class frmETS_Profile
             Dim sList As New frmETS_SaveNewLayer(Me)
             ' Only surface entries can become the new layer's surface.
             For Each ldef As layerDef In cControl.colNames
-                If ldef.pType = "SURFACE_TYPE" Then
+                If ldef.pType = "Est" Then
                     Dim ele As Integer = sList.SurfaceCombo.Items.Add(ldef.pName)
                 End If
             Next
@@ -427,7 +427,7 @@ Partial Public Class frmETS_Profile
             Dim eData As New frmETS_SaveData(Me)
             ' Only surface entries are listed for export.
             For Each ldef As layerDef In cControl.colNames
-                If ldef.pType = "SURFACE_TYPE" Then
+                If ldef.pType = "Est" Then
                     Dim iIdx As Integer = eData.lbSurfaces.Items.Add(ldef.pName)
                 End If
             Next
@@ -445,7 +445,7 @@ Partial Public Class frmETS_Profile
             Dim sStats As New frmETS_Stats(Me)
             ' Statistics are offered only for surface entries.
             For Each ldef As layerDef In cControl.colNames
-                If ldef.pType = "SURFACE_TYPE" Then
+                If ldef.pType = "Est" Then
                     Dim iIdx As Integer = sStats.SurfaceCombo.Items.Add(ldef.pName)
                 End If
             Next

@@ -181,6 +181,15 @@ Partial Public Class frmETS_Profile
         ContextMenu.Items.Add(miSymbol)
         ContextMenu.Items.Add(miRemoveProfile)
 
+        ' Menu items InitializeComponent builds without a handler: the View and Tools entries of
+        ' the chart tools do what their toolbar buttons do, and File > Exit closes the window.
+        AddHandler ZoomInMenuItem.Click, AddressOf ZoomInClick
+        AddHandler ZoomOutMenuItem.Click, AddressOf ZoomOutClick
+        AddHandler PrintMenuItem.Click, AddressOf HandClick
+        AddHandler ViewMenuItem2.Click, AddressOf InfoClick
+        AddHandler CloseMenuItem2.Click, AddressOf MeasureClick
+        AddHandler SettingsMenuItem2.Click, Sub(s As Object, ev As EventArgs) Me.Close()
+
         ' cmdReszalsaZo.Click is handled twice: CreateCrossSection starts a cross-section run and
         ' ReszalsaZoView ends one. Run together, the second undoes the first at once. The start
         ' stays on the menu item; the end goes to the Stop button of the cross-section toolbar,

@@ -614,7 +614,7 @@ Partial Class frmETS_Profile
         '
         'ProfileColumn
         '
-        Me.ProfileColumn.AspectName = "Name"
+        Me.ProfileColumn.AspectName = "pName"
         Me.ProfileColumn.FillsFreeSpace = True
         Me.ProfileColumn.IsEditable = False
         Me.ProfileColumn.MaximumWidth = 196

@@ -67,7 +67,7 @@ Public Class frmETS_VolumeForPolygons
 
         ' add the TIN layers.
         lCNT = 0
-        mycol = LayerFunctions.ET_GfenlaNiaLayers(FenlaNia.g_oMxDoc, False, lCNT)
+        mycol = LayerFunctions.ET_GfenlaNiaLayers("TIN_ETTIN", False, lCNT)
         Dim intButton As MsgBoxResult
 
         If mycol Is Nothing Then

@@ -304,9 +304,7 @@ Public Class frmMultipatchToFromPolygon
                             ' message or progress form is shown.
                             If (plyrESRITin Is Nothing) Then Exit Sub
                             Dim pESRITin As ITin = plyrESRITin.Dataset
-                            Dim x1 As MsgBoxResult = MsgBox(1)
                             pOutFC2 = AppGlobals.CoreEngine.PolygonToMultipatchEsriTin(pInFC, pESRITin, sOutFC, sResult2)
-                            Dim x2 As MsgBoxResult = MsgBox(2)
                         Case StringTable.GetString(49498)
                             Dim pSurfaceFL As IFeatureLayer = LayerFunctions.ET_getLayer(sTInFC)
                             If (pSurfaceFL Is Nothing) Then Exit Sub

@@ -102,9 +102,9 @@ Public Class frmMultiplyOffsetZs
 		pFCo = Nothing
 
 		Try
-			' When classReplace is False, the existing class is deleted first. If that fails, the
+			' When replace was chosen, the existing class is deleted first. If that fails, the
 			' run stops here with a red notice, and the dialog stays open.
-			If Not m_FCdetails.classReplace Then
+			If m_FCdetails.classReplace Then
 				If ET_DeleteFC(m_FCdetails.locationPath, m_FCdetails.baseName, m_FCdetails.locationCategory) = False Then
 					MainWizard.labDescription.Text = ET_Text(32850) _
 					& m_FCdetails.fullName & ET_Text(126073) 'The output feature class already exists.

@@ -28,7 +28,7 @@ Public Class frmTIN2EdgesNodes
 
         'Add the TIN layer names in the surface to the combobox list
         Dim lsLayer As New Collection
-        lsLayer = LayerFunctions.ET_GfenlaNiaLayers(vbNullString, False, 0)
+        lsLayer = LayerFunctions.ET_GfenlaNiaLayers("TIN_ETTIN", False, 0)
         ' A missing list and an empty list get the same message.
         If lsLayer Is Nothing Then
             Dim sMsg6 As MsgBoxResult = MsgBox(Message(55), MsgBoxStyle.OkOnly, Project2)
@@ -199,8 +199,8 @@ Public Class frmTIN2EdgesNodes
                 Exit Try
             End If
 
-            ' Only TIN and GRID layers are converted. Any other type leaves pFCls as Nothing, so
-            ' the run takes the failure path below.
+            ' Only TIN and PolygonZ TIN (TINNODE) layers are converted. Any other type leaves pFCls as
+            ' Nothing, so the run takes the failure path below.
             If sLayerType = "TIN" Then
                 pTinLayer = LayerFunctions.ET_GetTinLayer(sOpName)
                 If pTinLayer Is Nothing Then Exit Try
@@ -213,7 +213,7 @@ Public Class frmTIN2EdgesNodes
                 ElseIf sFunction = "T2b" Then
                     pFCls = PathSettings.ET_Surface2BreakLines(pTin, sFcName, bChkZ, bIsSingle, sBadParams)
                 End If
-            ElseIf sLayerType = "GRID" Then
+            ElseIf sLayerType = "TINNODE" Then
                 pFL = LayerFunctions.ET_getLayer(sOpName)
                 If pFL Is Nothing Then Exit Try
                 pFC = pFL.FeatureClass

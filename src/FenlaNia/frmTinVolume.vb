@@ -165,7 +165,7 @@ Public Class frmTinVolume
 
             ' Branch here based on the surface layer type
             Select Case sSurfaceLayerType
-                Case ("TIN File")
+                Case ("TIN")
 
                     pTinLayer = LayerFunctions.ET_GetTinLayer(cMapLayerName)
                     ' Leaving here skips the status window and the log end entry, but the Finally
@@ -177,7 +177,7 @@ Public Class frmTinVolume
                     ' The engine fills the min, max, volume and area values and ErrorMessage
                     ' through its ByRef arguments.
                     blnValid = AppGlobals.CoreEngine.VolumeOfEsriTin(ftTIN, ArgumentLevel, DTMMinZ, DTMMaxZ, DTMVolume, DTMFillSurfaceArea, ErrorMessage)
-                Case ("ET3D")
+                Case ("TINNODE")
 
                     pFLayer = LayerFunctions.ET_getLayer(cMapLayerName)
                     ' As with the TIN branch, a missing layer exits quietly, and the Finally block

@@ -56,8 +56,30 @@ Module AppGlobals
         Public Bottom As Integer
     End Structure
 
-    Public Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal wNewLong As Integer) As Long
-    Public Declare Function SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hwnd As Long) As Long
+    ''' <summary>
+    ''' What the profile window asks of the window system, done with the windows' own forms (there
+    ''' is no user32 here): the index DefaultHandle (GWL_HWNDPARENT) makes the window wNewLong the
+    ''' owner of the window hwnd, so it stays above it; other indexes change nothing. Returns the
+    ''' handle of the former owner, 0 when there was none.
+    ''' </summary>
+    Public Function SetWindowLong(ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal wNewLong As Integer) As Long
+        Dim pForm As Form = TryCast(Control.FromHandle(New IntPtr(hwnd)), Form)
+        If pForm Is Nothing OrElse nIndex <> DefaultHandle Then Return 0
+        Dim lOld As Long = If(pForm.Owner Is Nothing, 0, pForm.Owner.Handle.ToInt64())
+        pForm.Owner = TryCast(Control.FromHandle(New IntPtr(wNewLong)), Form)
+        Return lOld
+    End Function
+
+    ''' <summary>
+    ''' Brings the window hwnd to the front and gives it the focus; 0 when it is no window here.
+    ''' </summary>
+    Public Function SetForegroundWindow(ByVal hwnd As Long) As Long
+        Dim pForm As Form = TryCast(Control.FromHandle(New IntPtr(hwnd)), Form)
+        If pForm Is Nothing Then Return 0
+        pForm.Activate()
+        Return 1
+    End Function
+
     Public Declare Function GetWindowRect Lib "user32.dll" Alias "GetWindowRect" (ByVal hwnd As Integer, ByRef lpRect As RECT) As Integer
     Private Declare Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As String) As Integer
 

@@ -117,12 +117,12 @@ Module RegistryHelper
             If dirInfo.Exists Then
                 'ignore
             Else
-                dirInfo.CreateSubdirectory("ETS")
+                Directory.CreateDirectory(strDir)
             End If
 
             dirInfo = New DirectoryInfo(strDir)
             strDir = strDir & "\dsp"
-            If dirInfo.Exists Then
+            If Directory.Exists(strDir) Then
                 'ignore, already created
             Else
                 dirInfo.CreateSubdirectory("dsp")
@@ -132,7 +132,7 @@ Module RegistryHelper
             dirInfo = New DirectoryInfo(strDir)
             strDir = strDir & "\ing"
 
-            If dirInfo.Exists Then
+            If Directory.Exists(strDir) Then
                 'ignore, already created
             Else
                 dirInfo.CreateSubdirectory("ing")

@@ -6,7 +6,7 @@ Imports FenlaNia.ZalsaZo
 Namespace SurfaceTools
 ''' <summary>
 ''' The rest of SurfaceLayerTools: what the profile and line-of-sight tools ask of a surface layer
-''' (a raster or TIN layer of the focus map, by name) along a profile line: the height at a point,
+''' (a raster, TIN or PolygonZ TIN layer of the focus map, by name) along a profile line: the height at a point,
 ''' the surface profile, the crossings with polygon and line layers and the points of a point
 ''' layer near the line; and sending a new line to the profile window.
 ''' </summary>
@@ -17,9 +17,11 @@ Namespace SurfaceTools
 Partial Module SurfaceLayerTools
 
     ''' <summary>
-    ''' The number of intervals a surface profile is sampled in (so one more points).
+    ''' The number of intervals a surface profile is sampled in (so one more points) when no sample
+    ''' distance is set, and the most it is ever cut into.
     ''' </summary>
     Private Const PROFILE_SAMPLES As Integer = 200
+    Private Const MAX_PROFILE_SAMPLES As Integer = 100000
 
     ''' <summary>
     ''' The earth's mean radius in metres and in feet, for the line-of-sight curvature.
@@ -31,7 +33,8 @@ Partial Module SurfaceLayerTools
 
     ''' <summary>
     ''' The height of the surface layer named sSurface at pPoint (map coordinates): the cell value
-    ''' of a raster layer, or the TIN's elevation there. NoValueDouble when there is no such layer,
+    ''' of a raster layer, the height on the triangle of a PolygonZ TIN (a polygon layer with Z), or
+    ''' the TIN's elevation there. NoValueDouble when there is no such layer,
     ''' the point lies off the surface, or the cell holds no data.
     ''' </summary>
     Public Function ET_GetSurfaceHeight(ByVal sSurface As String, ByVal pPoint As IPoint) As Double
@@ -54,6 +57,8 @@ Partial Module SurfaceLayerTools
         Try
             Dim pRasterLayer As IRasterLayer = LayerFunctions.ET_GetRasterLayer(sSurface)
             If pRasterLayer IsNot Nothing Then Return ET_RasterHeight(pRasterLayer.Raster, x, y)
+            Dim pTriangles As List(Of List(Of Double())) = ET_PolygonZTriangles(sSurface)
+            If pTriangles IsNot Nothing Then Return ET_TriangleHeight(pTriangles, x, y)
 
             Dim pTinLayer As ITinLayer = LayerFunctions.ET_GetTinLayer(sSurface)
             If pTinLayer IsNot Nothing Then
@@ -94,6 +99,46 @@ Partial Module SurfaceLayerTools
         If oValue Is Nothing OrElse IsDBNull(oValue) Then Return AppGlobals.NoValueDouble
         If CDbl(oValue) = dNoData Then Return AppGlobals.NoValueDouble
         Return CDbl(oValue)
+    End Function
+
+    ''' <summary>
+    ''' The triangles of a polygon layer with Z values (the project's PolygonZ TIN, one triangle a
+    ''' feature: the surface combo lists polygon layers as TINs), as their first three vertices;
+    ''' Nothing when sSurface names no such layer.
+    ''' </summary>
+    Private Function ET_PolygonZTriangles(ByVal sSurface As String) As List(Of List(Of Double()))
+        Dim pLayer As IFeatureLayer = LayerFunctions.ET_getLayer(sSurface)
+        If pLayer Is Nothing OrElse pLayer.FeatureClass Is Nothing Then Return Nothing
+        If pLayer.FeatureClass.ShapeType <> esriGeometryType.esriGeometryPolygon OrElse Not GeoUtilities.ET_FCHasZ(pLayer.FeatureClass) Then Return Nothing
+        Dim triangles As New List(Of List(Of Double()))
+        Dim pCursor As IFeatureCursor = pLayer.FeatureClass.Search(Nothing, False)
+        Dim pFeature As IFeature = pCursor.NextFeature
+        Do Until pFeature Is Nothing
+            For Each part As List(Of Double()) In ET_Parts(pFeature.Shape)
+                If part.Count >= 3 Then triangles.Add(part.GetRange(0, 3))
+            Next
+            pFeature = pCursor.NextFeature
+        Loop
+        Return triangles
+    End Function
+
+    ''' <summary>
+    ''' The height at x,y on the plane of the first triangle holding it; NoValueDouble outside all
+    ''' of them or where a corner has no Z.
+    ''' </summary>
+    Private Function ET_TriangleHeight(ByVal triangles As List(Of List(Of Double())), ByVal x As Double, ByVal y As Double) As Double
+        For Each t As List(Of Double()) In triangles
+            Dim den As Double = (t(1)(1) - t(2)(1)) * (t(0)(0) - t(2)(0)) + (t(2)(0) - t(1)(0)) * (t(0)(1) - t(2)(1))
+            If den = 0 Then Continue For
+            Dim a As Double = ((t(1)(1) - t(2)(1)) * (x - t(2)(0)) + (t(2)(0) - t(1)(0)) * (y - t(2)(1))) / den
+            Dim b As Double = ((t(2)(1) - t(0)(1)) * (x - t(2)(0)) + (t(0)(0) - t(2)(0)) * (y - t(2)(1))) / den
+            Dim c As Double = 1 - a - b
+            If a < -0.000000001 OrElse b < -0.000000001 OrElse c < -0.000000001 Then Continue For
+            Dim z As Double = a * t(0)(2) + b * t(1)(2) + c * t(2)(2)
+            If Double.IsNaN(z) Then Return AppGlobals.NoValueDouble
+            Return z
+        Next
+        Return AppGlobals.NoValueDouble
     End Function
 
     ''' <summary>
@@ -255,30 +300,51 @@ Partial Module SurfaceLayerTools
     End Function
 
     ''' <summary>
-    ''' The profile of the surface layer named sSurface along pLine, sampled at PROFILE_SAMPLES
-    ''' equal steps; the first point has Type 1 (line start), the last Type 2 (line end). Nothing
-    ''' when there is no such surface layer or the line has no length.
+    ''' The profile of the surface layer named sSurface along pLine, sampled every sample distance
+    ''' (the setting SampleDistance, as the Sample Distance dialog counts it: the line is cut into
+    ''' Ceiling(length / distance) steps, the last one shorter, plus the start point); PROFILE_SAMPLES
+    ''' equal steps without a distance. The first point has Type 1 (line start), the last Type 2
+    ''' (line end). Nothing when there is no such surface layer or the line has no length.
     ''' </summary>
     Public Function ET_SurfaceProfile(ByVal sSurface As String, ByVal pLine As IPolyline) As Profile
         Try
             If pLine Is Nothing OrElse String.IsNullOrEmpty(sSurface) Then Return Nothing
-            If LayerFunctions.ET_GetRasterLayer(sSurface) Is Nothing AndAlso LayerFunctions.ET_GetTinLayer(sSurface) Is Nothing Then Return Nothing
+            Dim pTriangles As List(Of List(Of Double())) = Nothing
+            If LayerFunctions.ET_GetRasterLayer(sSurface) Is Nothing AndAlso LayerFunctions.ET_GetTinLayer(sSurface) Is Nothing Then
+                pTriangles = ET_PolygonZTriangles(sSurface)
+                If pTriangles Is Nothing Then Return Nothing
+            End If
             Dim vertices As List(Of Double()) = ET_Vertices(pLine)
             Dim dLength As Double = CDbl(pLine.Length)
             If vertices.Count < 2 OrElse dLength <= 0 Then Return Nothing
 
+            Dim dStep As Double = AppSettings.Settings.SampleDistance
+            Dim nSteps As Integer = PROFILE_SAMPLES
+            If dStep > 0 AndAlso dLength / dStep < MAX_PROFILE_SAMPLES Then
+                nSteps = CInt(Math.Max(1, Math.Ceiling(dLength / dStep)))
+            Else
+                nSteps = If(dStep > 0, MAX_PROFILE_SAMPLES, PROFILE_SAMPLES)
+                dStep = dLength / nSteps
+            End If
+
             Dim points As New List(Of profPoint)
-            For i As Integer = 0 To PROFILE_SAMPLES
+            For i As Integer = 0 To nSteps
                 Dim x As Double, y As Double
-                Dim dStation As Double = dLength * i / PROFILE_SAMPLES
+                Dim dStation As Double = Math.Min(dLength, dStep * i)
+                If i = nSteps Then dStation = dLength
                 ET_PointAtStation(vertices, dStation, x, y)
                 Dim p As New profPoint
                 p.Station = CSng(dStation)
-                p.Height = CSng(ET_GetSurfaceHeight(sSurface, x, y))
-                p.Type = If(i = 0, 1, If(i = PROFILE_SAMPLES, 2, 0))
+                p.Height = CSng(If(pTriangles Is Nothing, ET_GetSurfaceHeight(sSurface, x, y), ET_TriangleHeight(pTriangles, x, y)))
+                p.Type = If(i = 0, 1, If(i = nSteps, 2, 0))
                 points.Add(p)
             Next
-            Return ET_MakeProfile(sSurface, points)
+            Dim pProfile As Profile = ET_MakeProfile(sSurface, points)
+            ' The profile keeps its layer's source as the map lists it (ETS_GetMapLayers), so the
+            ' surface combo keeps the profile through changes of the map while the layer is there.
+            Dim sources As Generic.Dictionary(Of String, String) = ETS_GetMapLayers()
+            If sources IsNot Nothing AndAlso sources.ContainsKey(sSurface) Then pProfile.Source = sources(sSurface)
+            Return pProfile
         Catch ex As Exception
             LogModule.ET_WriteLogEntry(ex.Message & GeoUtilities.ET_GetVerString(), "ET_SurfaceProfile", False)
             Return Nothing

@@ -16,9 +16,9 @@ Namespace SurfaceTools
 Module SurfaceLayerTools
     'Populate combo list with available surface layers
     Public Function ETS_PopulateSurfaceLayersCombo(ByVal frmSLCombo As SurfaceLayerComboForm) As Boolean
-        ' Rebuilds the picker from raster layers, then TIN layers, keeping each name once. Returns
-        ' False if anything throws, and the list then holds only what was added before the
-        ' failure.
+        ' Rebuilds the picker from raster and TIN layers, then polygon layers (PolygonZ TINs),
+        ' keeping each name once. Returns False if anything throws, and the list then holds only
+        ' what was added before the failure.
         Dim cCol As New Collection
         Dim cCombo As System.Windows.Forms.ComboBox = frmSLCombo.cboSurfaceLayer
         'Keep a list of distinct items
@@ -31,11 +31,11 @@ Module SurfaceLayerTools
             ' layer still carries that name.
             sCurrentText = Trim(cCombo.Text)
             cCombo.Items.Clear()
-            cCol = ET_GfenlaNiaLayers(g_sRaster, True, 0)
+            cCol = ET_GfenlaNiaLayers("RASTER_TIN", True, 0)
             bMatch = False
             If Not cCol Is Nothing Then
-                ' SelectedIndex ends up as the count of raster layers only, with TIN layers
-                ' excluded, and 0 when no raster collection comes back.
+                ' SelectedIndex ends up as the count of raster and TIN layers, with polygon layers
+                ' excluded, and 0 when no collection comes back.
                 AppGlobals.SelectedIndex = cCol.Count()
                 If cCol.Count > 0 Then
                     ' The VB Collection is 1-based, hence 1 To Count.

@@ -40,9 +40,9 @@ Partial Friend Class WizardForm
         {5, "Contours from a TIN", "frmInterpolateContours", FenlaNia.ET_Globals.ET_Label_TinLayer},
         {6, "Volume under polygons", "frmETS_VolumeForPolygons", "cmdVolUnder"},
         {6, "Cut and fill under polygons", "frmETS_VolumeForPolygons", "cmdCutFill"},
-        {7, "Multipatch from polygons", "frmMultipatchToFromPolygon", StringTable.GetString(115843)},
-        {7, "Polygons from multipatches", "frmMultipatchToFromPolygon", StringTable.GetString(115919)},
-        {7, "Multipatch outlines", "frmMultipatchToFromPolygon", StringTable.GetString(117115)},
+        {7, "Polygons from multipatches", "frmMultipatchToFromPolygon", StringTable.GetString(115843)},
+        {7, "Multipatch from polygons", "frmMultipatchToFromPolygon", StringTable.GetString(115919)},
+        {7, "Polygon 3D characteristics", "frmMultipatchToFromPolygon", StringTable.GetString(117115)},
         {7, "Multiply Z values", "frmMultiplyOffsetZs", FenlaNia.TextLookups.ET_Text(117157)},
         {7, "Offset Z values", "frmMultiplyOffsetZs", FenlaNia.TextLookups.ET_Text(117144)},
         {7, "TIN volume", "frmTinVolume", Nothing},
@@ -50,7 +50,7 @@ Partial Friend Class WizardForm
         {9, "PolygonZ TIN to Esri TIN", "frmPolygonZToESRITINWizard", Nothing},
         {9, "TIN to edges", "frmTIN2EdgesNodes", "T2e"},
         {9, "TIN to nodes", "frmTIN2EdgesNodes", "T2p"},
-        {9, "TIN boundary", "frmTIN2EdgesNodes", "T2b"},
+        {9, "TIN to breaklines", "frmTIN2EdgesNodes", "T2b"},
         {10, "Build TIN", "frmBuildTINWizard_Old", Nothing}}
 
     ' The category and the constructor's function name of each wizard, by its name in the list.

@@ -55,28 +55,19 @@ Namespace ArcMap
     End Class
 
     ''' <summary>
-    ''' The extension's classes: registered as ArcMap registers them (each class's register function
-    ''' is called; the categories it registers in during that call are the class's), found by ProgId.
+    ''' The extension's classes (those with a register function), found by ProgId, and those
+    ''' registered in a category: a class is found there while an entry its register function made
+    ''' is registered. The first start registers the classes, as the extension's setup does before
+    ''' ArcMap first runs; the installer (ETSInstaller) unregisters and registers them again.
     ''' </summary>
     Public Class Extension
         Public ReadOnly Types As New List(Of Type)
-        Private ReadOnly m_categories As New Dictionary(Of Type, List(Of String))
         Public Sub New(asm As Assembly)
-            For Each t As Type In asm.GetTypes()
-                Dim reg As MethodInfo = t.GetMethods(BindingFlags.Public Or BindingFlags.Static).FirstOrDefault(Function(m) m.GetCustomAttributes(GetType(ComRegisterFunctionAttribute), False).Length > 0)
-                If reg Is Nothing Then Continue For
-                Types.Add(t)
-                Dim before As Integer = ComponentCategory.Registrations.Count
-                Try
-                    reg.Invoke(Nothing, New Object() {t})
-                    m_categories(t) = ComponentCategory.Registrations.Skip(before).Select(Function(r) r.Key).ToList()
-                Catch ex As Exception
-                    Console.Error.WriteLine("register " & t.FullName & ": " & If(ex.InnerException, ex).Message)
-                End Try
-            Next
+            Types.AddRange(ComponentCategory.ClassesOf(asm))
+            If Not Types.Any(Function(t) ComponentCategory.ClassEntries.ContainsKey(t)) Then ComponentCategory.RegisterClasses(asm)
         End Sub
         Public Function Registered(category As String) As List(Of Type)
-            Return Types.Where(Function(t) m_categories.ContainsKey(t) AndAlso m_categories(t).Contains(category)).ToList()
+            Return Types.Where(Function(t) ComponentCategory.IsRegistered(t, category)).ToList()
         End Function
         Public Function ByProgId(progId As String) As Type
             Return Types.FirstOrDefault(Function(t) String.Equals(ProgIdOf(t), progId, StringComparison.OrdinalIgnoreCase))
@@ -175,13 +166,21 @@ Namespace ArcMap
             Return cmd
         End Function
 
-        ''' <summary>Runs a command as a click on its button: a tool becomes the map view's tool.</summary>
+        ''' <summary>
+        ''' Runs a command as a click on its button: a tool becomes the map view's tool. A tool
+        ''' control (a control the toolbar hosts) is put on the tool control bar instead, as
+        ''' dragging it from ArcMap's Customize dialog onto a toolbar does.
+        ''' </summary>
         Public Sub Run(cmd As ICommand)
             Try
                 If Not cmd.Enabled Then Return
             Catch ex As Exception
                 Console.Error.WriteLine(cmd.GetType().Name & " state: " & ex.Message)
             End Try
+            If TypeOf cmd Is IToolControl Then
+                ShowToolControl(CType(cmd, IToolControl))
+                Return
+            End If
             If TypeOf cmd Is ITool Then
                 If CurrentTool IsNot Nothing AndAlso CurrentTool IsNot cmd Then CurrentTool.Deactivate()
                 CurrentTool = CType(cmd, ITool)
@@ -189,6 +188,26 @@ Namespace ArcMap
                 MapView.Cursor = If(bt IsNot Nothing AndAlso bt.CursorObject IsNot Nothing, bt.CursorObject, Cursors.Cross)
             End If
             cmd.OnClick()
+        End Sub
+
+        ''' <summary>
+        ''' Hosts a tool control's window on the tool control bar (made below the toolbars when first
+        ''' needed), once; a control that refuses toolbars (OnDrop) is not hosted.
+        ''' </summary>
+        Private Sub ShowToolControl(tc As IToolControl)
+            If Not tc.OnDrop(esriCmdBarType.esriCmdBarTypeToolbar) Then Return
+            Dim ctl As Control = Control.FromHandle(New IntPtr(tc.hWnd))
+            If ctl Is Nothing Then Return
+            Dim bar = Controls.OfType(Of ToolStrip)().FirstOrDefault(Function(s) s.Name = "ToolControls")
+            If bar Is Nothing Then
+                bar = New ToolStrip() With {.Name = "ToolControls", .Text = "Tool Controls"}
+                Controls.Add(bar)
+                Controls.SetChildIndex(bar, 1)
+            End If
+            If bar.Items.OfType(Of ToolStripControlHost)().Any(Function(h) h.Control Is ctl) Then Return
+            ' ArcMap shows the window at its own size; the strip would size it by its preferred size.
+            ctl.MinimumSize = ctl.Size
+            bar.Items.Add(New ToolStripControlHost(ctl))
         End Sub
 
         Private Function BuildCommandsMenu() As ToolStripMenuItem
@@ -349,20 +368,34 @@ Namespace ArcMap
             Dim k As Keys = Control.ModifierKeys
             Return If((k And Keys.Shift) <> 0, 1, 0) Or If((k And Keys.Control) <> 0, 2, 0) Or If((k And Keys.Alt) <> 0, 4, 0)
         End Function
+        ''' <summary>Tells the screen display where the pointer is and which buttons are held.</summary>
+        Private Sub ReportPointer(e As MouseEventArgs, buttons As Integer)
+            Dim d = CType(CType(Owner.Map, IActiveView).ScreenDisplay, ScreenDisplay)
+            d.PointerPosition = e.Location
+            d.PointerButtons = buttons
+        End Sub
+        Private ReadOnly Property HeldButtons As Integer
+            Get
+                Return CType(CType(Owner.Map, IActiveView).ScreenDisplay, ScreenDisplay).PointerButtons
+            End Get
+        End Property
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             MyBase.OnMouseDown(e)
             Focus()
+            ReportPointer(e, HeldButtons Or ButtonOf(e.Button))
             If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnMouseDown(ButtonOf(e.Button), ShiftOf(), e.X, e.Y)
         End Sub
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
             MyBase.OnMouseMove(e)
             If Owner Is Nothing Then Return
+            ReportPointer(e, HeldButtons)
             Dim p = Transform.ToMapPoint(e.X, e.Y)
             Owner.ShowStatus(String.Format("{0:0.###}, {1:0.###}", p.X, p.Y))
             If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnMouseMove(ButtonOf(e.Button), ShiftOf(), e.X, e.Y)
         End Sub
         Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
             MyBase.OnMouseUp(e)
+            ReportPointer(e, HeldButtons And Not ButtonOf(e.Button))
             If Owner.CurrentTool IsNot Nothing Then Owner.CurrentTool.OnMouseUp(ButtonOf(e.Button), ShiftOf(), e.X, e.Y)
         End Sub
         Protected Overrides Sub OnDoubleClick(e As EventArgs)

@@ -1,13 +1,15 @@
 ' Stand-in for the ESRI ArcObjects ADF base classes (ESRI.ArcGIS.ADF.BaseClasses) and component
 ' category registration (ESRI.ArcGIS.ADF.CATIDs): only what the project calls, written from its
-' callers (see the README). The category registry is kept in memory for the ArcMap stand-in.
+' callers (see the README). The category registry is kept in memory for the ArcMap stand-in; it also
+' calls the classes' register and unregister functions, as COM registration of an assembly does
+' (Mono's RegistrationServices does not), for the start and the extension's installer.
 Imports ESRI.ArcGIS.SystemUI
 
 Namespace ESRI.ArcGIS.ADF.CATIDs
     ''' <summary>
     ''' Component categories: each registration as (category, key), in order. The key is the class's
-    ''' registry key text as the caller wrote it; the host attributes it to the class whose register
-    ''' function made the call.
+    ''' registry key text as the caller wrote it; each entry is attributed to the class whose register
+    ''' function made the call (ClassEntries).
     ''' </summary>
     Public Class ComponentCategory
         Public Shared ReadOnly Registrations As New List(Of KeyValuePair(Of String, String))
@@ -17,6 +19,60 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
         Public Shared Sub Unregister(category As String, regKey As String)
             Registrations.RemoveAll(Function(r) r.Key = category AndAlso r.Value = regKey)
         End Sub
+
+        ''' <summary>The entries each class made in its register function when it last ran.</summary>
+        Public Shared ReadOnly ClassEntries As New Dictionary(Of Type, List(Of KeyValuePair(Of String, String)))
+
+        ''' <summary>The public classes of an assembly that have a register function (ComRegisterFunction).</summary>
+        Public Shared Function ClassesOf(asm As Reflection.Assembly) As List(Of Type)
+            Return asm.GetTypes().Where(Function(t) FunctionOf(t, GetType(Runtime.InteropServices.ComRegisterFunctionAttribute)) IsNot Nothing).ToList()
+        End Function
+
+        ''' <summary>
+        ''' What COM registration of an assembly does for these categories (Mono's
+        ''' RegistrationServices registers nothing): calls each class's register function with its
+        ''' type, and notes the entries each class made. False when a register function failed.
+        ''' </summary>
+        Public Shared Function RegisterClasses(asm As Reflection.Assembly) As Boolean
+            Dim ok As Boolean = True
+            For Each t As Type In ClassesOf(asm)
+                Dim before As Integer = Registrations.Count
+                ok = CallFunction(t, GetType(Runtime.InteropServices.ComRegisterFunctionAttribute)) And ok
+                ClassEntries(t) = Registrations.Skip(before).ToList()
+            Next
+            Return ok
+        End Function
+
+        ''' <summary>Calls each class's unregister function (ComUnregisterFunction), as unregistering the assembly does.</summary>
+        Public Shared Function UnregisterClasses(asm As Reflection.Assembly) As Boolean
+            Dim ok As Boolean = True
+            For Each t As Type In ClassesOf(asm)
+                If FunctionOf(t, GetType(Runtime.InteropServices.ComUnregisterFunctionAttribute)) IsNot Nothing Then
+                    ok = CallFunction(t, GetType(Runtime.InteropServices.ComUnregisterFunctionAttribute)) And ok
+                End If
+            Next
+            Return ok
+        End Function
+
+        ''' <summary>Whether an entry the class made in the category is still registered.</summary>
+        Public Shared Function IsRegistered(t As Type, category As String) As Boolean
+            Dim entries As List(Of KeyValuePair(Of String, String)) = Nothing
+            Return ClassEntries.TryGetValue(t, entries) AndAlso entries.Any(Function(e) e.Key = category AndAlso Registrations.Contains(e))
+        End Function
+
+        Private Shared Function FunctionOf(t As Type, attribute As Type) As Reflection.MethodInfo
+            Return t.GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).FirstOrDefault(Function(m) m.GetCustomAttributes(attribute, False).Length > 0)
+        End Function
+
+        Private Shared Function CallFunction(t As Type, attribute As Type) As Boolean
+            Try
+                FunctionOf(t, attribute).Invoke(Nothing, New Object() {t})
+                Return True
+            Catch ex As Exception
+                Console.Error.WriteLine(attribute.Name.Replace("Attribute", "") & " " & t.FullName & ": " & If(ex.InnerException, ex).Message)
+                Return False
+            End Try
+        End Function
     End Class
     Public Class MxCommands
         Public Shared Sub Register(regKey As String)

@@ -52,6 +52,7 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IGraphicsContainer
         Sub AddElement(Element As IElement, zorder As Integer)
         Sub DeleteElement(Element As IElement)
+        Sub UpdateElement(Element As IElement)
         Sub Reset()
         Function [Next]() As IElement
         Function LocateElements(Point As IPoint, Tolerance As Double) As IEnumElement

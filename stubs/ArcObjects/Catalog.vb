@@ -21,12 +21,12 @@ Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Catalog
     Public Interface IEnumGxObject
-        Property [Next](ParamArray args() As Object) As Object
-        Sub Reset(ParamArray args() As Object)
+        Function [Next]() As IGxObject
+        Sub Reset()
     End Interface
     Public Interface IGxObject
-        Property FullName(ParamArray args() As Object) As Object
-        Property IsValid(ParamArray args() As Object) As Object
+        ReadOnly Property FullName As String
+        ReadOnly Property IsValid As Boolean
         Property Category(ParamArray args() As Object) As Object
         Property ClassID(ParamArray args() As Object) As Object
         Property InternalObjectName(ParamArray args() As Object) As Object
@@ -34,6 +34,6 @@ Namespace ESRI.ArcGIS.Catalog
     Public Interface IGxObjectFilter
     End Interface
     Public Interface IGxObjectFilterCollection
-        Sub AddFilter(ParamArray args() As Object)
+        Sub AddFilter(filter As IGxObjectFilter, isDefault As Boolean)
     End Interface
 End Namespace

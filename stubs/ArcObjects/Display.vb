@@ -312,44 +312,25 @@ Namespace ESRI.ArcGIS.Display
     End Interface
 
     ''' <summary>
-    ''' TrackNew, called on a mouse press, follows the mouse until the buttons are released and
-    ''' returns the line from the press point to the release point (of length 0 for a click).
-    ''' Positions are read on the view under the mouse.
+    ''' TrackNew, called on a mouse press, follows the pointer that the host reports on the screen
+    ''' display (ScreenDisplay.PointerPosition and PointerButtons) until the buttons are released,
+    ''' and returns the line from the press point to the release point (of length 0 for a click).
     ''' </summary>
     Public Class RubberLine
         Implements IRubberBand
         Public Function TrackNew(ScreenDisplay As IScreenDisplay, Symbol As ISymbol) As IGeometry Implements IRubberBand.TrackNew
-            Dim view As Control = ViewUnderMouse()
-            Dim here As Func(Of IPoint) =
-                Function()
-                    Dim p As System.Drawing.Point = Control.MousePosition
-                    If view IsNot Nothing Then p = view.PointToClient(p)
-                    Return ScreenDisplay.DisplayTransformation.ToMapPoint(p.X, p.Y)
-                End Function
+            Dim display As ScreenDisplay = CType(ScreenDisplay, ScreenDisplay)
+            Dim here As Func(Of IPoint) = Function() display.DisplayTransformation.ToMapPoint(display.PointerPosition.X, display.PointerPosition.Y)
             Dim first As IPoint = here()
-            Dim feedback As New NewLineFeedback With {.Display = ScreenDisplay, .Symbol = Symbol}
+            Dim feedback As New NewLineFeedback With {.Display = display, .Symbol = Symbol}
             feedback.Start(first)
-            Do While Control.MouseButtons <> MouseButtons.None
+            Do While display.PointerButtons <> 0
                 Application.DoEvents()
                 feedback.MoveTo(here())
                 Threading.Thread.Sleep(15)
             Loop
             feedback.Stop()
             Return SketchFeedback.Shape(New Polyline(), {first, here()})
-        End Function
-        ''' <summary>The innermost visible control of an open window under the mouse, if any.</summary>
-        Private Shared Function ViewUnderMouse() As Control
-            Dim pos As System.Drawing.Point = Control.MousePosition
-            For Each f As Form In Application.OpenForms
-                If Not f.Visible OrElse Not f.Bounds.Contains(pos) Then Continue For
-                Dim c As Control = f
-                Do
-                    Dim child As Control = c.GetChildAtPoint(c.PointToClient(pos), GetChildAtPointSkip.Invisible)
-                    If child Is Nothing Then Return c
-                    c = child
-                Loop
-            Next
-            Return Nothing
         End Function
     End Class
     Public Class RubberLineClass

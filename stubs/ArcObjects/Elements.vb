@@ -162,7 +162,8 @@ Namespace ESRI.ArcGIS.Carto
     ''' A graphics container: its elements in drawing order (the last added on top) and the selected
     ''' ones. Reset takes a copy for Next to walk, so elements can be deleted on the way (deleted
     ''' ones are skipped). Adding or deleting an element raises ElementAdded or ElementDeleted with
-    ''' it; a deleted element leaves the selection.
+    ''' it; a deleted element leaves the selection. UpdateElement, called by whoever changed an
+    ''' element (its geometry or symbol), raises ElementUpdated.
     ''' </summary>
     Public MustInherit Class GraphicsContainer
         Implements IGraphicsContainer, IGraphicsContainerSelect, IGraphicsContainerEvents_Event
@@ -172,6 +173,7 @@ Namespace ESRI.ArcGIS.Carto
         Private m_pos As Integer
         Public Event ElementAdded As IGraphicsContainerEvents_ElementAddedEventHandler Implements IGraphicsContainerEvents_Event.ElementAdded
         Public Event ElementDeleted As IGraphicsContainerEvents_ElementDeletedEventHandler Implements IGraphicsContainerEvents_Event.ElementDeleted
+        Public Event ElementUpdated As IGraphicsContainerEvents_ElementUpdatedEventHandler Implements IGraphicsContainerEvents_Event.ElementUpdated
         ''' <summary>The elements, bottom first (the host draws them in this order).</summary>
         Public ReadOnly Property Elements As IList(Of IElement)
             Get
@@ -192,6 +194,9 @@ Namespace ESRI.ArcGIS.Carto
             If Not m_elements.Remove(Element) Then Return
             m_selection.Remove(Element)
             RaiseEvent ElementDeleted(Element)
+        End Sub
+        Public Sub UpdateElement(Element As IElement) Implements IGraphicsContainer.UpdateElement
+            If m_elements.Contains(Element) Then RaiseEvent ElementUpdated(Element)
         End Sub
         Public Sub Reset() Implements IGraphicsContainer.Reset
             m_cursor = m_elements.ToList()

@@ -3,10 +3,12 @@
 Namespace ESRI.ArcGIS.Carto
     Public Delegate Sub IGraphicsContainerEvents_ElementAddedEventHandler(Element As IElement)
     Public Delegate Sub IGraphicsContainerEvents_ElementDeletedEventHandler(Element As IElement)
-    ''' <summary>A graphics container's events: an element added to it or deleted from it.</summary>
+    Public Delegate Sub IGraphicsContainerEvents_ElementUpdatedEventHandler(Element As IElement)
+    ''' <summary>A graphics container's events: an element added to it, deleted from it or updated in it.</summary>
     Public Interface IGraphicsContainerEvents_Event
         Event ElementAdded As IGraphicsContainerEvents_ElementAddedEventHandler
         Event ElementDeleted As IGraphicsContainerEvents_ElementDeletedEventHandler
+        Event ElementUpdated As IGraphicsContainerEvents_ElementUpdatedEventHandler
     End Interface
     Public Delegate Sub IActiveViewEvents_ItemAddedEventHandler(Item As Object)
     Public Delegate Sub IActiveViewEvents_ItemDeletedEventHandler(Item As Object)
@@ -31,12 +33,24 @@ End Namespace
 
 Namespace ESRI.ArcGIS.Editor
     Public Delegate Sub IEditEvents_OnStopEditingEventHandler(save As Boolean)
-    ''' <summary>The editor: its state and the stop-editing event.</summary>
+    Public Delegate Sub IEditEvents_OnStartEditingEventHandler()
+    Public Delegate Sub IEditEvents_OnCurrentLayerChangedEventHandler()
+    ''' <summary>The editor: its state and the start-editing, stop-editing and current-layer events.</summary>
     Public Class Editor
         Public Event OnStopEditing As IEditEvents_OnStopEditingEventHandler
+        Public Event OnStartEditing As IEditEvents_OnStartEditingEventHandler
+        Public Event OnCurrentLayerChanged As IEditEvents_OnCurrentLayerChangedEventHandler
         ''' <summary>Ends the edit session, raising OnStopEditing.</summary>
         Public Sub StopEditing(saveChanges As Boolean)
             RaiseEvent OnStopEditing(saveChanges)
+        End Sub
+        ''' <summary>Starts an edit session, raising OnStartEditing.</summary>
+        Public Sub StartEditing(ParamArray args() As Object)
+            RaiseEvent OnStartEditing()
+        End Sub
+        ''' <summary>Changes the target layer, raising OnCurrentLayerChanged.</summary>
+        Public Sub SetCurrentLayer(ParamArray args() As Object)
+            RaiseEvent OnCurrentLayerChanged()
         End Sub
     End Class
 End Namespace

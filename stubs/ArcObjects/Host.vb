@@ -333,6 +333,12 @@ Namespace ESRI.ArcGIS.Display
         Public ReadOnly Property ActiveCache As Short Implements IScreenDisplay.ActiveCache
         Public ReadOnly Property Drawings As New List(Of KeyValuePair(Of ISymbol, IGeometry))
         Public Event Drawn As EventHandler
+        ''' <summary>
+        ''' The pointer on the view as the host last reported it: its place in pixels and the mouse
+        ''' buttons held (1 left, 2 right, 4 middle; 0 none). A rubber band follows it.
+        ''' </summary>
+        Public Property PointerPosition As System.Drawing.Point
+        Public Property PointerButtons As Integer
         Public Sub StartDrawing(hDC As Integer, cacheID As Short) Implements IScreenDisplay.StartDrawing
             Drawings.Clear()
         End Sub

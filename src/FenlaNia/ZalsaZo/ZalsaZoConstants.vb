@@ -14,13 +14,14 @@ End Class
 
 ''' <summary>
 ''' Defaults of the graph definitions (names StyleParser reads) and the descriptions of the
-''' line-of-sight segments profileSymbology colours.
+''' line-of-sight segments profileSymbology colours: those chartControl.CalculateVisibility gives
+''' them (NFill seen, Fill hidden, LVV no data).
 ''' </summary>
 Module ChartConstants
     Public Const ETPROF_TEXT_SOLID_CIRCLE As String = "Circle"
     Public Const ETPROF_TEXT_SOLID_LINE_STYLE As String = "Solid"
-    Public Const vbVisible As String = "Visible"
-    Public Const vbInvisible As String = "Invisible"
-    Public Const vbNodata As String = "NoData"
+    Public Const vbVisible As String = "NFill"
+    Public Const vbInvisible As String = "Fill"
+    Public Const vbNodata As String = "LVV"
 End Module
 End Namespace

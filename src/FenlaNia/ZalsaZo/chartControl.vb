@@ -39,7 +39,7 @@ Namespace FenlaNia.ZalsaZo
         ''' <summary>
         ''' m_Zoom is the factor applied for each mouse wheel step.
         ''' </summary>
-        Private m_Zoom As Single
+        Private m_Zoom As Single = 1.1F
 
         ''' <summary>
         ''' m_minZoomPx holds the largest allowed scaleX and m_maxZoomPx the smallest. Both are set
@@ -767,9 +767,10 @@ Namespace FenlaNia.ZalsaZo
 
                 Next
                 ' Profile minimum and maximum values of 1000000000 and -1000000000 are replaced
-                ' with a range of 0 to 1.
+                ' with a range of 0 to 1, and a range without height (a flat profile) gets 1.
                 If m_minHeight = 1000000000 Then m_minHeight = 0
                 If m_maxHeight = -1000000000 Then m_maxHeight = m_minHeight + 1
+                If m_maxHeight <= m_minHeight Then m_maxHeight = m_minHeight + 1
 
                 ' Point series can only widen the height range. A value of -1000000000 means the
                 ' series has no height there.
@@ -1160,7 +1161,7 @@ Namespace FenlaNia.ZalsaZo
         ''' The pivot is measured from the pane's left edge and up from its bottom edge, as ZoomPane
         ''' expects. Wheel up zooms in by m_Zoom and wheel down zooms out by the same factor.
         ''' </summary>
-        Private Sub chartControl_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Private Sub chartControl_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
             Try
                 Dim dpx As Single = e.X - chartPane.pxLeft
                 Dim dpy As Single = chartPane.pxBottom - e.Y
