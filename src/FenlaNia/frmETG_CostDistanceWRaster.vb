@@ -43,7 +43,7 @@ Public Class frmETG_CostDistanceWRaster
 
         ' bSpatAnalystTools is filled by the call. A False value only shows a warning, and the
         ' form still loads.
-        allLayers = LayerFunctions.ET_GetProjectedFL(c_sAppNameShort, bSpatAnalystTools)
+        allLayers = LayerFunctions.ET_GetProjectedFL(m_EngFlDes, bSpatAnalystTools)
         If bSpatAnalystTools = False Then
             MsgBox(LoadResString(10006))    'Spatial Analyst not loaded
         End If
@@ -66,7 +66,7 @@ Public Class frmETG_CostDistanceWRaster
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
         'FC Raster
-        allLayers = LayerFunctions.ETG_GetRasterLayers(True, nLayerCount, c_sAppNameShort)
+        allLayers = LayerFunctions.ETG_GetRasterLayers(True, nLayerCount, cStar)
         If allLayers Is Nothing Then
             MsgBox(LoadResString(10600), MsgBoxStyle.OkOnly, c_sAppNameShort)
             Me.Close()

@@ -145,7 +145,7 @@ Public Class frmETG_Viewshed
         Dim errorMsg As String = ETG_IsValidRasterName(OutFile, RasPath, RasFile, FullName, FTest, True)
 
         Try
-            If Not (errorMsg = "OK") Then
+            If Not (errorMsg = cFALSE) Then
                 Dim Msg As MsgBoxResult
                 Msg = MsgBox(errorMsg)
                 Exit Sub
@@ -349,7 +349,7 @@ Public Class frmETG_Viewshed
         End If
 
         strResult = ETG_GetUserRasterName(StringTable.vj(32593), m_FileName, ProjPath, ProgID, Valid, UserAnswer, Me)
-        If (UserAnswer <> "OK") Then
+        If (UserAnswer <> cFALSE) Then
             ' Cancelling the file dialog clears the output name, which keeps Next disabled.
             Me.txtResult.Text = String.Empty
         Else

@@ -1150,7 +1150,7 @@ Partial Module LayerFunctions
     ' ---------------------------------------------------------------------------------
     '
     Public Function ETS_GetETTINLayers(Optional ByVal bVis As Boolean = False, _
-                                        Optional ByVal lInvalidCount As Integer = 0) As Collection
+                                        Optional ByRef lInvalidCount As Integer = 0) As Collection
 
         ' Lists valid feature layers holding ET TIN nodes: non-annotation polygon classes with Z
         ' values, an elevation field (ELEV or ET_ELE) and a FORMLINE field. bVis limits the list
