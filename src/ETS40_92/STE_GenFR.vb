@@ -50,13 +50,23 @@ Public Class STE_GenFR
     End Function
 
     ''' <summary>
-    ''' Creates the feature class a profile is exported to: fullName is the output, geometryType
-    ''' "Point" (with a Station field) or "Polyline", Z within zMin..zMax. Returns Nothing while it
-    ''' creates nothing.
+    ''' Creates the feature class a profile is exported to: fullName is the output (a shapefile in an
+    ''' existing folder), geometryType "Point" (PointZ features with a Station field) or "Polyline"
+    ''' (PolylineZ features), for heights within zMin..zMax. The shapefile keeps no Z domain, so the
+    ''' range and the application only describe the export. Nothing, with the reason in the log,
+    ''' when the class exists already or can't be made.
     ''' </summary>
     Public Function PE_CreateExportFClass(ByVal fullName As String, ByVal geometryType As String, ByVal zMin As Double, _
                                           ByVal zMax As Double, ByVal application As ESRI.ArcGIS.Framework.IApplication) As IFeatureClass
-        Return Nothing
+        Dim msg As String = String.Empty
+        Dim fc As IFeatureClass
+        If String.Equals(geometryType, "Point", StringComparison.OrdinalIgnoreCase) Then
+            fc = ETS_Core.NewFeatureClass(fullName, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, True, msg, "Station", esriFieldType.esriFieldTypeDouble)
+        Else
+            fc = ETS_Core.NewFeatureClass(fullName, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline, True, msg)
+        End If
+        If fc Is Nothing Then SurfaceTools.LogModule.ET_WriteLogEntry(msg, "PE_CreateExportFClass", False)
+        Return fc
     End Function
 
 End Class

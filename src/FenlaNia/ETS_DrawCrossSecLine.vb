@@ -206,10 +206,10 @@ Public NotInheritable Class ETS_DrawCrossSecLine
                 ' existing markers are deleted.
                 If pLine.Length > 0 Then
                     'delete graphic elements
-                    ElementDrawing.ETS_DeleteGraphicElements("", True, False)
+                    ElementDrawing.ETS_DeleteGraphicElements(StringTable.GetString(47539), True, False)
                     'draw the new line
 
-                    ElementDrawing.ETS_DrawPolyline(pLine, True, "", System.Drawing.Color.Red.ToArgb(), 1, 0)
+                    ElementDrawing.ETS_DrawPolyline(pLine, True, StringTable.GetString(47539), System.Drawing.Color.Red.ToArgb(), 1, 0)
                 Else
                     Exit Sub
                 End If

@@ -384,7 +384,7 @@ Partial Public Class frmETS_Profile
             Dim pEleProp As IElementProperties2
             Dim pGraphicsContainer As IGraphicsContainer
             Dim pMap As IMap
-            sMessage = MsgBox("Clear Graphicks?", MsgBoxStyle.YesNo)
+            sMessage = MsgBox("Clear Graphics?", MsgBoxStyle.YesNo)
             Select Case sMessage
                 Case vbYes
                     ' When a file was loaded, its layer is removed without asking for a path.

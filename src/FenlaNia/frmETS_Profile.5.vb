@@ -229,7 +229,7 @@ Partial Public Class frmETS_Profile
         End Try
     End Sub
 
-    Private Sub ReszalsaZoView(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReszalsaZo.Click
+    Private Sub ReszalsaZoView(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProfileToolButton.Click
         Try
             ' The line is read before it is cleared further down, and it is passed on to
             ' newProfile.

@@ -153,8 +153,9 @@ Partial Public Class frmETS_Profile
         miSymbol = NewMenuItem("miSymbol", "Symbology...")
         miRemoveProfile = NewMenuItem("miRemoveProfile", "Remove")
 
-        ' File menu: the output commands go before the print group. tsbExportXY and tsbStats
-        ' repeat cmdSaveData and cmdStats, so only the latter are placed.
+        ' File menu: the output commands go before the print group. cmdSaveData and cmdStats
+        ' repeat tsbExportXY and tsbStats, so only the latter are placed: the former list the
+        ' surfaces whose layer type equals a numbered text, which none does.
         Dim iAt As Integer = FileMenuItem.DropDownItems.IndexOf(MenuSeparator2)
         If iAt < 0 Then iAt = FileMenuItem.DropDownItems.Count
         FileMenuItem.DropDownItems.Insert(iAt, New System.Windows.Forms.ToolStripSeparator)
@@ -162,7 +163,7 @@ Partial Public Class frmETS_Profile
         FileMenuItem.DropDownItems.Insert(iAt, cmdProfileOnLayout)
         FileMenuItem.DropDownItems.Insert(iAt, tsbSaveInLayer)
         FileMenuItem.DropDownItems.Insert(iAt, tsbSaveInNewLayer)
-        FileMenuItem.DropDownItems.Insert(iAt, cmdSaveData)
+        FileMenuItem.DropDownItems.Insert(iAt, tsbExportXY)
         FileMenuItem.DropDownItems.Insert(iAt, cmdSaveImage)
 
         ' Tools menu: the data commands under its Data item, then the run and option commands.
@@ -170,7 +171,7 @@ Partial Public Class frmETS_Profile
         ImportMenuItem.DropDownItems.Add(tsbAddLayer)
         ToolsMenuItem.DropDownItems.Add(New System.Windows.Forms.ToolStripSeparator)
         ToolsMenuItem.DropDownItems.Add(cmdReszalsaZo)
-        ToolsMenuItem.DropDownItems.Add(cmdStats)
+        ToolsMenuItem.DropDownItems.Add(tsbStats)
         ToolsMenuItem.DropDownItems.Add(New System.Windows.Forms.ToolStripSeparator)
         ToolsMenuItem.DropDownItems.Add(cmdSampleDistance)
         ToolsMenuItem.DropDownItems.Add(cmdProfileOptions)
@@ -189,13 +190,6 @@ Partial Public Class frmETS_Profile
         AddHandler ViewMenuItem2.Click, AddressOf InfoClick
         AddHandler CloseMenuItem2.Click, AddressOf MeasureClick
         AddHandler SettingsMenuItem2.Click, Sub(s As Object, ev As EventArgs) Me.Close()
-
-        ' cmdReszalsaZo.Click is handled twice: CreateCrossSection starts a cross-section run and
-        ' ReszalsaZoView ends one. Run together, the second undoes the first at once. The start
-        ' stays on the menu item; the end goes to the Stop button of the cross-section toolbar,
-        ' which nothing else handles.
-        RemoveHandler cmdReszalsaZo.Click, AddressOf ReszalsaZoView
-        AddHandler ProfileToolButton.Click, AddressOf ReszalsaZoView
 
         ' The rotation toolbar and the line-of-sight options serve the line-of-sight window, the
         ' cross section the ordinary profile; the cross-section toolbar shows only during a run.

@@ -116,6 +116,8 @@ Public Class frmETS_SaveInLayer
             End If
         Next
         If Not bPoints Then iCount += InsertLine(pRun, dRunStart, bHasZ, iStation, pGeoDataset, pFeatureCursor, pFeatureBuffer)
+        ' The cursor buffers its inserts: they are written to the layer's data here.
+        pFeatureCursor.Flush()
         Return iCount
     End Function
 

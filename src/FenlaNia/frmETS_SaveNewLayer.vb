@@ -93,7 +93,7 @@ Public Class frmETS_SaveNewLayer
         End Try
     End Sub
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceCombo.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceCombo.TextChanged, SurfaceCombo.SelectedIndexChanged
 
         Try
             Dim strSurface As String
@@ -282,6 +282,7 @@ Public Class frmETS_SaveNewLayer
                 ' Load the polyline feature
                 pFeatureCursor.InsertFeature(pFeatureBuffer)
             End If
+            pFeatureCursor.Flush()
 
             ' Display type for confirmation
             Dim strResult As String

@@ -78,7 +78,7 @@ Public Class frmETS_Stats
     End Sub
 
     ' calculate the statistics of the selected profile
-    Private Sub SurfaceCombo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceCombo.TextChanged
+    Private Sub SurfaceCombo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceCombo.TextChanged, SurfaceCombo.SelectedIndexChanged
         Dim maxHeight As Double
         Dim minHeight As Double
         Dim prevPoint As ZalsaZo.profPoint

@@ -113,6 +113,11 @@ Namespace ArcMap
             fileMenu.DropDownItems.Add("Add Data...", Nothing, Sub() AddDataDialog())
             fileMenu.DropDownItems.Add("Exit", Nothing, Sub() Close())
             m_menu.Items.Add(fileMenu)
+            ' As ArcMap's View menu: the map (data view) or the page layout (layout view).
+            Dim viewMenu As New ToolStripMenuItem("View")
+            viewMenu.DropDownItems.Add("Data View", Nothing, Sub() Document.ActiveView = CType(Map, IActiveView))
+            viewMenu.DropDownItems.Add("Layout View", Nothing, Sub() Document.ActiveView = CType(Document.PageLayout, IActiveView))
+            m_menu.Items.Add(viewMenu)
             m_menu.Items.Add(BuildCommandsMenu())
             Toolbox = New Toolbox(Me)
             m_menu.Items.Add(Toolbox.Menu())
@@ -138,6 +143,8 @@ Namespace ArcMap
                                                           MapView.Invalidate()
                                                       End Sub
             AddHandler CType(CType(Map, IActiveView).ScreenDisplay, ScreenDisplay).Drawn, Sub() MapView.Invalidate()
+            AddHandler CType(Document.PageLayout, PageLayout).Invalidated, Sub() MapView.Invalidate()
+            AddHandler CType(Document, MxDocument).ActiveViewChanged, Sub() MapView.Invalidate()
             AddHandler Toc.ItemCheck, Sub(s, e)
                                           Map.Layer(e.Index).Visible = (e.NewValue = CheckState.Checked)
                                           MapView.Invalidate()
@@ -335,6 +342,10 @@ Namespace ArcMap
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             If Owner Is Nothing Then Return
+            If TypeOf Owner.Document.ActiveView Is PageLayout Then
+                PaintLayout(e.Graphics, CType(Owner.Document.ActiveView, PageLayout))
+                Return
+            End If
             Dim t As DisplayTransformation = Transform
             t.DeviceFrame = ClientSize
             Dim toScreen As Func(Of Double, Double, PointF) =
@@ -359,6 +370,34 @@ Namespace ArcMap
             Next
             For Each d In CType(view.ScreenDisplay, ScreenDisplay).Drawings
                 GraphicsPainter.DrawShape(e.Graphics, toScreen, d.Key, d.Value, Nothing)
+            Next
+        End Sub
+        ''' <summary>
+        ''' The layout view: a letter page (8.5 x 11 inches, the page's units) on grey, fitted to the
+        ''' view, with the layout's graphic elements drawn on it in page units.
+        ''' </summary>
+        Private Sub PaintLayout(g As Graphics, layout As PageLayout)
+            Dim t = CType(layout.ScreenDisplay.DisplayTransformation, DisplayTransformation)
+            t.DeviceFrame = ClientSize
+            If t.VisibleBounds Is Nothing Then
+                Dim page As New ESRI.ArcGIS.Geometry.Envelope()
+                page.PutCoords(-0.5, -0.5, 9.0, 11.5)
+                t.VisibleBounds = page
+            End If
+            Dim toScreen As Func(Of Double, Double, PointF) =
+                Function(x, y)
+                    Dim p As New ESRI.ArcGIS.Geometry.Point()
+                    p.PutCoords(x, y)
+                    Dim sx, sy As Integer
+                    t.FromMapPoint(p, sx, sy)
+                    Return New PointF(sx, sy)
+                End Function
+            g.Clear(Color.LightGray)
+            Dim p0 As PointF = toScreen(0, 11), p1 As PointF = toScreen(8.5, 0)
+            g.FillRectangle(Brushes.White, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y)
+            g.DrawRectangle(Pens.Black, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y)
+            For Each el As IElement In layout.Elements
+                GraphicsPainter.DrawElement(g, toScreen, el)
             Next
         End Sub
         Private Shared Function ButtonOf(b As MouseButtons) As Integer

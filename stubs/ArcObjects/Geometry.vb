@@ -544,5 +544,31 @@ Found:
         Public Property Name As String = "Unknown" Implements IDatum.Name
         Public Property FactoryCode As Integer Implements IDatum.FactoryCode
     End Class
+
+    ''' <summary>
+    ''' The coordinate system in the .prj file beside a data file (its well-known text): a projected
+    ''' system with its linear unit (the last UNIT of the text), a geographic system, or an unknown
+    ''' system when there is no such file or text.
+    ''' </summary>
+    Public NotInheritable Class PrjFile
+        Public Shared Function Read(dataPath As String) As ISpatialReference
+            Dim prj As String = IO.Path.ChangeExtension(dataPath, ".prj")
+            If Not IO.File.Exists(prj) Then Return New UnknownCoordinateSystem()
+            Dim wkt As String = IO.File.ReadAllText(prj).Trim()
+            Dim name As String = Text.RegularExpressions.Regex.Match(wkt, "^\w+\[""([^""]*)""").Groups(1).Value
+            If wkt.StartsWith("PROJCS", StringComparison.OrdinalIgnoreCase) Then
+                Dim unit As New LinearUnitClass()
+                Dim units = Text.RegularExpressions.Regex.Matches(wkt, "UNIT\[""([^""]*)""\s*,\s*([-+0-9.eE]+)")
+                If units.Count > 0 Then
+                    unit.Name = units(units.Count - 1).Groups(1).Value
+                    unit.MetersPerUnit = Double.Parse(units(units.Count - 1).Groups(2).Value, Globalization.CultureInfo.InvariantCulture)
+                End If
+                Return New ProjectedCoordinateSystemClass() With {.Name = name, .CoordinateUnit = unit}
+            ElseIf wkt.StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
+                Return New GeographicCoordinateSystemClass() With {.Name = name}
+            End If
+            Return New UnknownCoordinateSystem()
+        End Function
+    End Class
 #End Region
 End Namespace

@@ -244,8 +244,14 @@ Namespace ESRI.ArcGIS.Carto
                 Return New EnumLayer(m_layers.Where(Function(l) LayerFilter.Matches(l, uid)).ToList())
             End Get
         End Property
+        ''' <summary>
+        ''' Adds a layer on top. As in ArcMap, a map without a coordinate system takes the first
+        ''' projected or geographic one a layer brings.
+        ''' </summary>
         Public Sub AddLayer(layer As ILayer) Implements IMap.AddLayer
             m_layers.Insert(0, layer)
+            Dim sr = If(TypeOf layer Is IGeoDataset, CType(layer, IGeoDataset).SpatialReference, Nothing)
+            If SpatialReference Is Nothing AndAlso (TypeOf sr Is IProjectedCoordinateSystem OrElse TypeOf sr Is IGeographicCoordinateSystem) Then SpatialReference = sr
             If m_layers.Count = 1 OrElse ScreenDisplay.DisplayTransformation.VisibleBounds Is Nothing Then
                 Dim g = TryCast(layer, IGeoDataset)
                 If g IsNot Nothing AndAlso g.Extent IsNot Nothing Then Extent = g.Extent

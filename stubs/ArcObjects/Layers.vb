@@ -111,6 +111,7 @@ Namespace ESRI.ArcGIS.Carto
             If Dataset Is Nothing Then Throw New FileNotFoundException("Raster not found", path)
             m_path = Dataset.FilePath
             Name = IO.Path.GetFileName(path)
+            SpatialReference = Dataset.SpatialReference
         End Sub
         Public Property FilePath(ParamArray args() As Object) As Object Implements IRasterLayer.FilePath
             Get

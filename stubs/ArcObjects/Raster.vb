@@ -82,7 +82,7 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             If Not File.Exists(filePath) AndAlso File.Exists(filePath & ".asc") Then filePath &= ".asc"
             If Not File.Exists(filePath) Then Return Nothing
             Dim g As AsciiGrid = AsciiGrid.Read(filePath)
-            Return New RasterDataset(filePath, g, If(g.IsFloat, rstPixelType.PT_FLOAT, rstPixelType.PT_LONG))
+            Return New RasterDataset(filePath, g, If(g.IsFloat, rstPixelType.PT_FLOAT, rstPixelType.PT_LONG)) With {.SpatialReference = PrjFile.Read(filePath)}
         End Function
         Public Sub Save()
             Grid.Write(FilePath)
