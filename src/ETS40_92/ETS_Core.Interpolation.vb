@@ -172,34 +172,10 @@ Partial Public Class ETS_Core
                                               ByRef msg As String) As IFeatureClass
         Dim g As Grid = ReadGrid(raster, msg)
         If g Is Nothing Then Return Nothing
-        If interval <= 0 Then msg = " ETS_Core.InterpolateContoursRaster: the interval must be above zero" : Return Nothing
         Dim data = g.Cells.Cast(Of Double)().Where(Function(v) Not Double.IsNaN(v)).ToList()
         If data.Count = 0 Then msg = " ETS_Core.InterpolateContoursRaster: the raster has no data cells" : Return Nothing
-        Dim k0 As Double = Math.Ceiling((data.Min() - baseContour) / interval), k1 As Double = Math.Floor((data.Max() - baseContour) / interval)
-        If k1 - k0 > 100000 Then msg = " ETS_Core.InterpolateContoursRaster: the interval gives too many contours" : Return Nothing
-        Dim fc As IFeatureClass = NewFeatureClass(outFeatureClass, esriGeometryType.esriGeometryPolyline, False, msg, StringTable.GetString(41282), esriFieldType.esriFieldTypeDouble)
-        If fc Is Nothing Then Return Nothing
-        Dim height As Integer = fc.FindField(StringTable.GetString(41282))
-        Dim cursor As IFeatureCursor = fc.Insert(True)
-        For k As Double = k0 To k1
-            Dim level As Double = baseContour + k * interval
-            For Each line In Trace(g, level)
-                If smooth Then line = Chaikin(line, Math.Max(1, CInt(mode)))
-                Dim pl As IPointCollection = New Polyline
-                For Each xy In line
-                    Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-                    p.PutCoords(xy(0), xy(1))
-                    pl.AddPoint(p)
-                Next
-                Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
-                buffer.Shape = pl
-                buffer.Value(height) = level
-                cursor.InsertFeature(buffer)
-            Next
-        Next
-        cursor.Flush()
-        msg = String.Empty
-        Return fc
+        Return WriteContours(outFeatureClass, data.Min(), data.Max(), interval, baseContour, mode, smooth, "InterpolateContoursRaster", msg, _
+                             Function(level) Trace(g, level))
     End Function
 
     ''' <summary>
@@ -425,6 +401,53 @@ Partial Public Class ETS_Core
                 End If
             Next
         Next
+        Return JoinSegments(segments, at)
+    End Function
+
+    ''' <summary>
+    ''' Contour polylines into the new feature class outFeatureClass with the Double height field
+    ''' the contour tools declare (41282): at every baseContour + k interval (k whole) from lo to hi,
+    ''' the lines linesAt gives for the level, smoothed mode times (at least once) when smooth.
+    ''' Nothing, with the reason in msg, for an interval not above zero, more than 100000 levels or
+    ''' an output that exists already.
+    ''' </summary>
+    Private Shared Function WriteContours(ByVal outFeatureClass As String, ByVal lo As Double, ByVal hi As Double, ByVal interval As Double, _
+                                          ByVal baseContour As Double, ByVal mode As Short, ByVal smooth As Boolean, ByVal member As String, _
+                                          ByRef msg As String, ByVal linesAt As Func(Of Double, List(Of List(Of Double())))) As IFeatureClass
+        If interval <= 0 Then msg = " ETS_Core." & member & ": the interval must be above zero" : Return Nothing
+        Dim k0 As Double = Math.Ceiling((lo - baseContour) / interval), k1 As Double = Math.Floor((hi - baseContour) / interval)
+        If k1 - k0 > 100000 Then msg = " ETS_Core." & member & ": the interval gives too many contours" : Return Nothing
+        Dim fc As IFeatureClass = NewFeatureClass(outFeatureClass, esriGeometryType.esriGeometryPolyline, False, msg, StringTable.GetString(41282), esriFieldType.esriFieldTypeDouble)
+        If fc Is Nothing Then Return Nothing
+        Dim height As Integer = fc.FindField(StringTable.GetString(41282))
+        Dim cursor As IFeatureCursor = fc.Insert(True)
+        For k As Double = k0 To k1
+            Dim level As Double = baseContour + k * interval
+            For Each line In linesAt(level)
+                If smooth Then line = Chaikin(line, Math.Max(1, CInt(mode)))
+                Dim pl As IPointCollection = New Polyline
+                For Each xy In line
+                    Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+                    p.PutCoords(xy(0), xy(1))
+                    pl.AddPoint(p)
+                Next
+                Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
+                buffer.Shape = pl
+                buffer.Value(height) = level
+                cursor.InsertFeature(buffer)
+            Next
+        Next
+        cursor.Flush()
+        msg = String.Empty
+        Return fc
+    End Function
+
+    ''' <summary>
+    ''' Segments (two keys each) joined into lines of x, y through the points at their keys: a
+    ''' segment is followed by the one sharing its end key, both ways; a closed line ends at its
+    ''' start. Repeated points are dropped, and so are lines that shrink to a point.
+    ''' </summary>
+    Private Shared Function JoinSegments(ByVal segments As List(Of Long()), ByVal at As Dictionary(Of Long, Double())) As List(Of List(Of Double()))
         Dim byKey As New Dictionary(Of Long, List(Of Integer))
         For i As Integer = 0 To segments.Count - 1
             For Each k In segments(i)
@@ -449,7 +472,6 @@ Partial Public Class ETS_Core
                     If forward Then chain.Add(other) Else chain.Insert(0, other)
                 Loop
             Next
-            ' A level through a node gives the same point twice; a line that shrinks to a point goes.
             Dim line As New List(Of Double())
             For Each k In chain
                 If line.Count = 0 OrElse line(line.Count - 1)(0) <> at(k)(0) OrElse line(line.Count - 1)(1) <> at(k)(1) Then line.Add(at(k))

@@ -148,7 +148,7 @@ Partial Public Class ETS_Core
     ''' number) within the range of the heights used by the triangles. A triangle whose corners lie
     ''' on both sides of a level (a corner at the level counts as above it) gives one segment
     ''' between the two edges the level crosses, linearly between their ends; segments that meet on
-    ''' an edge are joined into lines (see PZJoinSegments), closed where they come round. With
+    ''' an edge are joined into lines (see JoinSegments), closed where they come round. With
     ''' smooth each line is smoothed by corner cutting (Chaikin), mode times (0 or less counts as
     ''' once). A level that crosses no triangle gives no line, so the output may be empty.
     ''' Nothing, with the reason in msg, when the interval is not above zero, there are no
@@ -157,90 +157,29 @@ Partial Public Class ETS_Core
     Private Shared Function PZContours(ByVal nodes As List(Of Double()), ByVal triangles As List(Of Integer()), ByVal outFeatureClass As String, _
                                        ByVal interval As Double, ByVal baseContour As Double, ByVal mode As Short, ByVal smooth As Boolean, _
                                        ByVal member As String, ByRef msg As String) As IFeatureClass
-        If interval <= 0 Then msg = " ETS_Core." & member & ": the interval must be above zero" : Return Nothing
         If triangles.Count = 0 Then msg = " ETS_Core." & member & ": the TIN has no triangles" : Return Nothing
-        Dim heights = triangles.SelectMany(Function(t) t).Select(Function(i) nodes(i)(2)).ToList()
-        Dim k0 As Double = Math.Ceiling((heights.Min() - baseContour) / interval), k1 As Double = Math.Floor((heights.Max() - baseContour) / interval)
-        If k1 - k0 > 100000 Then msg = " ETS_Core." & member & ": the interval gives too many contours" : Return Nothing
-        Dim fc As IFeatureClass = NewFeatureClass(outFeatureClass, esriGeometryType.esriGeometryPolyline, False, msg, StringTable.GetString(41282), esriFieldType.esriFieldTypeDouble)
-        If fc Is Nothing Then Return Nothing
-        Dim height As Integer = fc.FindField(StringTable.GetString(41282))
-        Dim cursor As IFeatureCursor = fc.Insert(True)
-        For k As Double = k0 To k1
-            Dim level As Double = baseContour + k * interval
-            ' The crossing on each edge (keyed by its two nodes), and the segments between them.
-            Dim at As New Dictionary(Of Long, Double())
-            Dim segments As New List(Of Long())
-            For Each t In triangles
-                Dim crossed As New List(Of Long)
-                For c As Integer = 0 To 2
-                    Dim a As Integer = Math.Min(t(c), t((c + 1) Mod 3)), b As Integer = Math.Max(t(c), t((c + 1) Mod 3))
-                    If (nodes(a)(2) >= level) = (nodes(b)(2) >= level) Then Continue For
-                    Dim key As Long = CLng(a) * Integer.MaxValue + b
-                    If Not at.ContainsKey(key) Then
-                        Dim f As Double = (level - nodes(a)(2)) / (nodes(b)(2) - nodes(a)(2))
-                        at(key) = New Double() {nodes(a)(0) + f * (nodes(b)(0) - nodes(a)(0)), nodes(a)(1) + f * (nodes(b)(1) - nodes(a)(1))}
-                    End If
-                    crossed.Add(key)
+        Dim heights = triangles.SelectMany(Function(tri) tri).Select(Function(i) nodes(i)(2)).ToList()
+        Return WriteContours(outFeatureClass, heights.Min(), heights.Max(), interval, baseContour, mode, smooth, member, msg, _
+            Function(level)
+                ' The crossing on each edge (keyed by its two nodes), and the segments between them.
+                Dim at As New Dictionary(Of Long, Double())
+                Dim segments As New List(Of Long())
+                For Each tri In triangles
+                    Dim crossed As New List(Of Long)
+                    For c As Integer = 0 To 2
+                        Dim a As Integer = Math.Min(tri(c), tri((c + 1) Mod 3)), b As Integer = Math.Max(tri(c), tri((c + 1) Mod 3))
+                        If (nodes(a)(2) >= level) = (nodes(b)(2) >= level) Then Continue For
+                        Dim key As Long = CLng(a) * Integer.MaxValue + b
+                        If Not at.ContainsKey(key) Then
+                            Dim f As Double = (level - nodes(a)(2)) / (nodes(b)(2) - nodes(a)(2))
+                            at(key) = New Double() {nodes(a)(0) + f * (nodes(b)(0) - nodes(a)(0)), nodes(a)(1) + f * (nodes(b)(1) - nodes(a)(1))}
+                        End If
+                        crossed.Add(key)
+                    Next
+                    If crossed.Count = 2 Then segments.Add(crossed.ToArray())
                 Next
-                If crossed.Count = 2 Then segments.Add(crossed.ToArray())
-            Next
-            For Each line In PZJoinSegments(segments, at)
-                If smooth Then line = Chaikin(line, Math.Max(1, CInt(mode)))
-                Dim pl As IPointCollection = New Polyline
-                For Each xy In line
-                    Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-                    p.PutCoords(xy(0), xy(1))
-                    pl.AddPoint(p)
-                Next
-                Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
-                buffer.Shape = pl
-                buffer.Value(height) = level
-                cursor.InsertFeature(buffer)
-            Next
-        Next
-        cursor.Flush()
-        msg = String.Empty
-        Return fc
-    End Function
-
-    ''' <summary>
-    ''' Segments (two keys each) joined into lines of x, y through the points at their keys: a
-    ''' segment is followed by the one sharing its end key, both ways; a closed line ends at its
-    ''' start. Repeated points are dropped, and so are lines that shrink to a point.
-    ''' </summary>
-    Private Shared Function PZJoinSegments(ByVal segments As List(Of Long()), ByVal at As Dictionary(Of Long, Double())) As List(Of List(Of Double()))
-        Dim byKey As New Dictionary(Of Long, List(Of Integer))
-        For i As Integer = 0 To segments.Count - 1
-            For Each k In segments(i)
-                If Not byKey.ContainsKey(k) Then byKey(k) = New List(Of Integer)
-                byKey(k).Add(i)
-            Next
-        Next
-        Dim used(segments.Count - 1) As Boolean
-        Dim lines As New List(Of List(Of Double()))
-        For i As Integer = 0 To segments.Count - 1
-            If used(i) Then Continue For
-            used(i) = True
-            Dim chain As New List(Of Long)(segments(i))
-            For Each forward In {True, False}
-                Do
-                    Dim ends As Long = If(forward, chain(chain.Count - 1), chain(0))
-                    Dim free = byKey(ends).Where(Function(j) Not used(j)).ToList()
-                    If free.Count = 0 Then Exit Do
-                    Dim nextSeg As Integer = free(0)
-                    used(nextSeg) = True
-                    Dim other As Long = If(segments(nextSeg)(0) = ends, segments(nextSeg)(1), segments(nextSeg)(0))
-                    If forward Then chain.Add(other) Else chain.Insert(0, other)
-                Loop
-            Next
-            Dim line As New List(Of Double())
-            For Each k In chain
-                If line.Count = 0 OrElse line(line.Count - 1)(0) <> at(k)(0) OrElse line(line.Count - 1)(1) <> at(k)(1) Then line.Add(at(k))
-            Next
-            If line.Count > 1 Then lines.Add(line)
-        Next
-        Return lines
+                Return JoinSegments(segments, at)
+            End Function)
     End Function
 
     ''' <summary>The text that tells an x, y apart (a node of a TIN).</summary>
