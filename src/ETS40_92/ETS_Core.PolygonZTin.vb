@@ -83,7 +83,7 @@ Partial Public Class ETS_Core
             Next
             Dim source As Integer = sources.GroupBy(Function(g) g).OrderByDescending(Function(g) g.Count()).ThenBy(Function(g) g.Key).First().Key
             Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
-            buffer.Shape = PZTriangle(corners)
+            buffer.Shape = TrianglePolygonZ(corners.ToArray())
             For Each i In copied
                 Dim o As Integer = fc.FindField(features.Fields.Field(i).Name)
                 If o >= 0 AndAlso source >= 1 AndAlso source <= list.Count Then buffer.Value(o) = list(source - 1).Value(i)
@@ -201,22 +201,6 @@ Partial Public Class ETS_Core
             If Not corners.Any(Function(q) q.X = p.X AndAlso q.Y = p.Y) Then corners.Add(p)
         Next
         Return If(corners.Count = 3, corners, Nothing)
-    End Function
-
-    ''' <summary>A PolygonZ triangle of three corners (x, y, z): one ring, clockwise, closed.</summary>
-    Private Shared Function PZTriangle(ByVal corners As List(Of Double())) As IGeometry
-        Dim a As Double() = corners(0), b As Double() = corners(1), c As Double() = corners(2)
-        If (b(0) - a(0)) * (c(1) - a(1)) - (c(0) - a(0)) * (b(1) - a(1)) > 0 Then corners = New List(Of Double()) From {a, c, b}
-        Dim ring As IPointCollection = New Polygon
-        CType(ring, IZAware).ZAware = True
-        For Each xyz In corners.Concat({corners(0)})
-            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-            p.PutCoords(xyz(0), xyz(1))
-            p.Z = xyz(2)
-            CType(p, IZAware).ZAware = True
-            ring.AddPoint(p)
-        Next
-        Return CType(ring, IGeometry)
     End Function
 
 End Class

@@ -47,7 +47,7 @@ Partial Public Class ETS_Core
         If Not HasFeatures(multipatches, "MultipatchToPolygon", msg) Then Return Nothing
         If multipatches.ShapeType <> esriGeometryType.esriGeometryMultiPatch Then msg = " ETS_Core.MultipatchToPolygon: the input is not a multipatch feature class" : Return Nothing
         Dim names As New List(Of String)
-        Dim fc As IFeatureClass = NewFeatureClass(outFeatureClass, esriGeometryType.esriGeometryPolygon, True, msg, SolidFields(multipatches, names).ToArray())
+        Dim fc As IFeatureClass = NewFeatureClass(outFeatureClass, esriGeometryType.esriGeometryPolygon, True, msg, AttributePairs(multipatches, names).ToArray())
         If fc Is Nothing Then Return Nothing
         Dim cursor As IFeatureCursor = fc.Insert(True)
         For Each f As IFeature In ReadFeatures(multipatches)
@@ -60,11 +60,11 @@ Partial Public Class ETS_Core
                 Dim pg As IPointCollection = New Polygon
                 CType(pg, IZAware).ZAware = True
                 For Each v In ring.Concat({ring(0)})
-                    pg.AddPoint(SolidPoint(v(0), v(1), v(2)))
+                    pg.AddPoint(PointZ(v(0), v(1), v(2)))
                 Next
                 Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
                 buffer.Shape = pg
-                SolidCopy(f, multipatches, buffer, fc, names)
+                CopyAttributes(f, multipatches, buffer, fc, names)
                 cursor.InsertFeature(buffer)
             Next
         Next
@@ -152,7 +152,7 @@ Partial Public Class ETS_Core
         If Not HasFeatures(polylines, "PolylineZCharacteristics", msg) Then Return Nothing
         If polylines.ShapeType <> esriGeometryType.esriGeometryPolyline Then msg = " ETS_Core.PolylineZCharacteristics: the input is not a polyline feature class" : Return Nothing
         Dim names As New List(Of String)
-        Dim fields As List(Of Object) = SolidFields(polylines, names)
+        Dim fields As List(Of Object) = AttributePairs(polylines, names)
         Dim ids As Integer() = {37270, 37289, 37308, 37319, 37330, 37343, 37360, 37369, 37382, 37399, 37420, 37435}
         For Each id As Integer In ids
             SolidAddField(fields, StringTable.GetString(id), esriFieldType.esriFieldTypeDouble)
@@ -165,7 +165,7 @@ Partial Public Class ETS_Core
             Dim all = parts.SelectMany(Function(p) p).ToList()
             Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
             buffer.Shape = f.ShapeCopy
-            SolidCopy(f, polylines, buffer, fc, names)
+            CopyAttributes(f, polylines, buffer, fc, names)
             If all.Count > 0 Then
                 Dim v As Double() = SolidLineFigures(parts, minSlope)
                 Dim lows = parts.SelectMany(Function(p) SolidSlopeTurns(SolidSlopeKinds(p, minSlope), -1, downSlopeCount, upSlopeCount).Select(Function(t) p(t(0))(2))).ToList()
@@ -213,7 +213,7 @@ Partial Public Class ETS_Core
         If Not HasFeatures(polylines, "SplitPolylinesZBySlope", msg) Then Return Nothing
         If polylines.ShapeType <> esriGeometryType.esriGeometryPolyline Then msg = " ETS_Core.SplitPolylinesZBySlope: the input is not a polyline feature class" : Return Nothing
         Dim names As New List(Of String)
-        Dim fields As List(Of Object) = SolidFields(polylines, names)
+        Dim fields As List(Of Object) = AttributePairs(polylines, names)
         Dim ids As Integer() = {37270, 37289, 37308, 37319, 37569, 37582, 37601, 37620, 37639, 37650, 37665}
         For Each id As Integer In ids
             SolidAddField(fields, StringTable.GetString(id), If(id >= 37650, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble))
@@ -255,7 +255,7 @@ Partial Public Class ETS_Core
                     bounds.Add(at)
                     If pointCursor IsNot Nothing Then
                         Dim buffer As IFeatureBuffer = points.CreateFeatureBuffer()
-                        buffer.Shape = SolidPoint(verts(at)(0), verts(at)(1), verts(at)(2))
+                        buffer.Shape = PointZ(verts(at)(0), verts(at)(1), verts(at)(2))
                         buffer.Value(points.FindField(StringTable.GetString(pointIds(0)))) = CDbl(f.OID)
                         buffer.Value(points.FindField(StringTable.GetString(pointIds(1)))) = along + half
                         buffer.Value(points.FindField(StringTable.GetString(pointIds(2)))) = If(inserted, 1.0, 0.0)
@@ -274,11 +274,11 @@ Partial Public Class ETS_Core
                 Dim pl As IPointCollection = New Polyline
                 CType(pl, IZAware).ZAware = True
                 For Each v In piece
-                    pl.AddPoint(SolidPoint(v(0), v(1), v(2)))
+                    pl.AddPoint(PointZ(v(0), v(1), v(2)))
                 Next
                 Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
                 buffer.Shape = pl
-                SolidCopy(f, polylines, buffer, fc, names)
+                CopyAttributes(f, polylines, buffer, fc, names)
                 Dim sums As Double() = SolidLineFigures({piece}.ToList(), minSlope)
                 Dim dz As Double = piece.Last()(2) - piece(0)(2)
                 Dim run As Double = Math.Sqrt((piece.Last()(0) - piece(0)(0)) ^ 2 + (piece.Last()(1) - piece(0)(1)) ^ 2)
@@ -320,7 +320,7 @@ Partial Public Class ETS_Core
         Dim triangles As List(Of Double()()) = SurfaceTriangles(surface, member, msg)
         If triangles Is Nothing Then Return Nothing
         Dim names As New List(Of String)
-        Dim fields As List(Of Object) = SolidFields(polygons, names)
+        Dim fields As List(Of Object) = AttributePairs(polygons, names)
         For Each id As Integer In SolidPolygonFields
             SolidAddField(fields, StringTable.GetString(id), esriFieldType.esriFieldTypeDouble)
         Next
@@ -337,7 +337,7 @@ Partial Public Class ETS_Core
                 For Each piece In pieces
                     Dim ring As IPointCollection = New Ring
                     For Each v In piece.Concat({piece(0)})
-                        ring.AddPoint(SolidPoint(v(0), v(1), v(2)))
+                        ring.AddPoint(PointZ(v(0), v(1), v(2)))
                     Next
                     mp.AddGeometry(ring)
                 Next
@@ -345,7 +345,7 @@ Partial Public Class ETS_Core
             Else
                 buffer.Shape = f.ShapeCopy
             End If
-            SolidCopy(f, polygons, buffer, fc, names)
+            CopyAttributes(f, polygons, buffer, fc, names)
             Dim area2D As Double = 0, area3D As Double = 0, weighted As Double = 0
             For Each piece In pieces
                 For k As Integer = 1 To piece.Count - 2
@@ -464,42 +464,12 @@ Partial Public Class ETS_Core
         Return list
     End Function
 
-    ''' <summary>A new point with Z.</summary>
-    Private Shared Function SolidPoint(ByVal x As Double, ByVal y As Double, ByVal z As Double) As IPoint
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.PutCoords(x, y)
-        p.Z = z
-        CType(p, IZAware).ZAware = True
-        Return p
-    End Function
-
-    ''' <summary>
-    ''' The attribute fields of a feature class (not its FID and shape) as name and type pairs for
-    ''' NewFeatureClass; names gets their names.
-    ''' </summary>
-    Private Shared Function SolidFields(ByVal fc As IFeatureClass, ByVal names As List(Of String)) As List(Of Object)
-        Dim pairs As New List(Of Object)
-        For i As Integer = 0 To fc.Fields.FieldCount - 1
-            Dim f As IField = fc.Fields.Field(i)
-            If f.Type = esriFieldType.esriFieldTypeOID OrElse f.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
-            names.Add(f.Name) : pairs.Add(f.Name) : pairs.Add(f.Type)
-        Next
-        Return pairs
-    End Function
-
     ''' <summary>Adds a name and type pair unless a field of that name is there already (its values are then overwritten).</summary>
     Private Shared Sub SolidAddField(ByVal pairs As List(Of Object), ByVal name As String, ByVal type As esriFieldType)
         For i As Integer = 0 To pairs.Count - 2 Step 2
             If String.Equals(CStr(pairs(i)), name, StringComparison.OrdinalIgnoreCase) Then Return
         Next
         pairs.Add(name) : pairs.Add(type)
-    End Sub
-
-    ''' <summary>Copies the values of the named fields from a source feature to a buffer of the output.</summary>
-    Private Shared Sub SolidCopy(ByVal f As IFeature, ByVal source As IFeatureClass, ByVal buffer As IFeatureBuffer, ByVal target As IFeatureClass, ByVal names As List(Of String))
-        For Each n As String In names
-            buffer.Value(target.FindField(n)) = f.Value(source.FindField(n))
-        Next
     End Sub
 
     ''' <summary>
@@ -517,7 +487,7 @@ Partial Public Class ETS_Core
         If eyes Is Nothing OrElse goals Is Nothing Then Return Nothing
         Dim drop As Double = If(useCurvature, (1 - refraction) / (EarthDiameterMetres * If(radiusFactor > 0, radiusFactor, 1)), 0)
         Dim names As New List(Of String)
-        Dim fields As List(Of Object) = SolidFields(observers, names)
+        Dim fields As List(Of Object) = AttributePairs(observers, names)
         Dim seen As String = StringTable.ETSMessages40(44577)
         SolidAddField(fields, seen, esriFieldType.esriFieldTypeDouble)
         SolidAddField(fields, SolidTargetFid, esriFieldType.esriFieldTypeInteger)
@@ -528,7 +498,7 @@ Partial Public Class ETS_Core
             For Each t In goals
                 Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
                 buffer.Shape = o.Item1.ShapeCopy
-                SolidCopy(o.Item1, observers, buffer, fc, names)
+                CopyAttributes(o.Item1, observers, buffer, fc, names)
                 buffer.Value(fc.FindField(seen)) = If(SolidSightClear(triangles, o.Item2, t.Item2, drop), 1.0, 0.0)
                 buffer.Value(fc.FindField(SolidTargetFid)) = t.Item1.OID
                 cursor.InsertFeature(buffer)

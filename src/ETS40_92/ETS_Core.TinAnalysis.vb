@@ -256,28 +256,6 @@ Partial Public Class ETS_Core
         Return If(a < 0, a + 360, a)
     End Function
 
-    ''' <summary>A triangle as a polygon with Z: one clockwise ring through its corners, closed.</summary>
-    Private Shared Function TrianglePolygonZ(ByVal t As Double()()) As IGeometry
-        Dim order As Integer() = If((t(1)(0) - t(0)(0)) * (t(2)(1) - t(0)(1)) - (t(2)(0) - t(0)(0)) * (t(1)(1) - t(0)(1)) > 0, {0, 2, 1, 0}, {0, 1, 2, 0})
-        Dim ring As IPointCollection = New Ring
-        For Each k In order
-            ring.AddPoint(PointZ(t(k)(0), t(k)(1), t(k)(2)))
-        Next
-        Dim polygon As IGeometryCollection = New Polygon
-        CType(polygon, IZAware).ZAware = True
-        polygon.AddGeometry(ring)
-        Return polygon
-    End Function
-
-    ''' <summary>A point with Z.</summary>
-    Private Shared Function PointZ(ByVal x As Double, ByVal y As Double, ByVal z As Double) As IPoint
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.PutCoords(x, y)
-        p.Z = z
-        CType(p, IZAware).ZAware = True
-        Return p
-    End Function
-
     ''' <summary>The figures of VolumeOfEsriTin / VolumeOfETTin for either kind of surface.</summary>
     Private Shared Function TinVolume(ByVal surface As Object, ByVal level As Double, ByRef minZ As Double, ByRef maxZ As Double, _
                                       ByRef volume As Double, ByRef surfaceArea As Double, ByVal member As String, ByRef msg As String) As Boolean
@@ -310,11 +288,8 @@ Partial Public Class ETS_Core
         Dim triangles As List(Of Double()()) = SurfaceTriangles(surface, member, msg)
         If triangles Is Nothing Then Return Nothing
         Dim added As String() = If(cutFill, {"LEVEL", "CUT", "FILL", "NET", "CUTAREA", "FILLAREA"}, {"LEVEL", "AREA2D", "AREA3D", "VOLABOVE", "VOLBELOW"})
-        Dim fields As List(Of Object) = AttributePairs(polygons, added)
         Dim names As New List(Of String)
-        For i As Integer = 0 To fields.Count - 2 Step 2
-            names.Add(CStr(fields(i)))
-        Next
+        Dim fields As List(Of Object) = AttributePairs(polygons, names, added)
         For Each n In added
             fields.AddRange({n, esriFieldType.esriFieldTypeDouble})
         Next
@@ -324,9 +299,7 @@ Partial Public Class ETS_Core
         For Each f As IFeature In ReadFeatures(polygons)
             Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
             buffer.Shape = f.ShapeCopy
-            For Each n In names
-                buffer.Value(fc.FindField(n)) = f.Value(polygons.FindField(n))
-            Next
+            CopyAttributes(f, polygons, buffer, fc, names)
             Dim own As Double = If(field < 0, level, Number(f, field))
             Dim clip As Nts.Geometry = NtsPolygon(f.Shape)
             If Not Double.IsNaN(own) AndAlso clip IsNot Nothing Then
@@ -507,7 +480,8 @@ Partial Public Class ETS_Core
                                       ByVal newZ As Func(Of Double, Double, Double, Double), _
                                       ByVal extra As Func(Of IPoint, IPoint, List(Of Double()))) As IFeatureClass
         If features Is Nothing Then msg = " ETS_Core." & member & ": no input features" : Return Nothing
-        Dim fields As List(Of Object) = AttributePairs(features)
+        Dim names As New List(Of String)
+        Dim fields As List(Of Object) = AttributePairs(features, names)
         Dim fc As IFeatureClass = NewFeatureClass(outFeatureClass, features.ShapeType, True, msg, fields.ToArray())
         If fc Is Nothing Then Return Nothing
         Dim cursor As IFeatureCursor = fc.Insert(True)
@@ -515,9 +489,7 @@ Partial Public Class ETS_Core
             If f.Shape Is Nothing OrElse f.Shape.IsEmpty Then Continue For
             Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
             buffer.Shape = ShapeWithZ(f.Shape, newZ, extra)
-            For i As Integer = 0 To fields.Count - 2 Step 2
-                buffer.Value(fc.FindField(CStr(fields(i)))) = f.Value(features.FindField(CStr(fields(i))))
-            Next
+            CopyAttributes(f, features, buffer, fc, names)
             cursor.InsertFeature(buffer)
         Next
         cursor.Flush()
@@ -554,21 +526,6 @@ Partial Public Class ETS_Core
             result.AddGeometry(part)
         Next
         Return result
-    End Function
-
-    ''' <summary>
-    ''' The attribute fields of a feature class as pairs of name and esriFieldType (not its FID or
-    ''' shape), leaving out those named in skip (any case).
-    ''' </summary>
-    Private Shared Function AttributePairs(ByVal fc As IFeatureClass, ByVal ParamArray skip() As String) As List(Of Object)
-        Dim pairs As New List(Of Object)
-        For i As Integer = 0 To fc.Fields.FieldCount - 1
-            Dim f As IField = fc.Fields.Field(i)
-            If f.Type = esriFieldType.esriFieldTypeOID OrElse f.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
-            If skip.Any(Function(s) String.Equals(s, f.Name, StringComparison.OrdinalIgnoreCase)) Then Continue For
-            pairs.AddRange({f.Name, f.Type})
-        Next
-        Return pairs
     End Function
 
 #End Region

@@ -148,11 +148,8 @@ Partial Public Class ETS_Core
             prefix &= StringTable.GetString(30330)
         End If
         Dim ids As List(Of Integer) = If(valueAt Is Nothing, StatisticsFields.ToList(), {42983}.Concat(StatisticsFields).ToList())
-        Dim fields As New List(Of Object)
-        For i As Integer = 0 To source.Fields.FieldCount - 1
-            Dim f As IField = source.Fields.Field(i)
-            If f.Type <> esriFieldType.esriFieldTypeOID AndAlso f.Type <> esriFieldType.esriFieldTypeGeometry Then fields.AddRange({f.Name, f.Type})
-        Next
+        Dim names As New List(Of String)
+        Dim fields As List(Of Object) = AttributePairs(source, names)
         For Each id As Integer In ids
             fields.AddRange({prefix & StringTable.GetString(id), If(id = 42992, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)})
         Next
@@ -162,9 +159,7 @@ Partial Public Class ETS_Core
         For k As Integer = 0 To features.Count - 1
             Dim buffer As IFeatureBuffer = fc.CreateFeatureBuffer()
             buffer.Shape = features(k).ShapeCopy
-            For i As Integer = 0 To fields.Count - 2 - ids.Count * 2 Step 2
-                buffer.Value(fc.FindField(CStr(fields(i)))) = features(k).Value(source.FindField(CStr(fields(i))))
-            Next
+            CopyAttributes(features(k), source, buffer, fc, names)
             Dim v As List(Of Double) = valuesOf(k)
             Dim stats As Double() = Statistics(v, cellSize, high)
             If valueAt IsNot Nothing Then buffer.Value(fc.FindField(prefix & StringTable.GetString(42983))) = valueAt(k)

@@ -411,6 +411,51 @@ Partial Public Class ETS_Core
     End Function
 
     ''' <summary>
+    ''' The attribute fields of a feature class (not its FID and shape, nor those named in skip) as
+    ''' name and type pairs for NewFeatureClass; names, when given, gets their names.
+    ''' </summary>
+    Private Shared Function AttributePairs(ByVal fc As IFeatureClass, ByVal names As List(Of String), ByVal ParamArray skip() As String) As List(Of Object)
+        Dim pairs As New List(Of Object)
+        For i As Integer = 0 To fc.Fields.FieldCount - 1
+            Dim f As IField = fc.Fields.Field(i)
+            If f.Type = esriFieldType.esriFieldTypeOID OrElse f.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+            If skip.Any(Function(s) String.Equals(s, f.Name, StringComparison.OrdinalIgnoreCase)) Then Continue For
+            pairs.AddRange({f.Name, f.Type})
+            If names IsNot Nothing Then names.Add(f.Name)
+        Next
+        Return pairs
+    End Function
+
+    ''' <summary>Copies the values of the named fields from a source feature to a buffer of the output.</summary>
+    Private Shared Sub CopyAttributes(ByVal f As IFeature, ByVal source As IFeatureClass, ByVal buffer As IFeatureBuffer, ByVal target As IFeatureClass, ByVal names As IEnumerable(Of String))
+        For Each n As String In names
+            buffer.Value(target.FindField(n)) = f.Value(source.FindField(n))
+        Next
+    End Sub
+
+    ''' <summary>A point with Z.</summary>
+    Private Shared Function PointZ(ByVal x As Double, ByVal y As Double, ByVal z As Double) As IPoint
+        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+        p.PutCoords(x, y)
+        p.Z = z
+        CType(p, IZAware).ZAware = True
+        Return p
+    End Function
+
+    ''' <summary>A triangle as a polygon with Z: one clockwise ring through its corners, closed.</summary>
+    Private Shared Function TrianglePolygonZ(ByVal t As Double()()) As IGeometry
+        Dim order As Integer() = If((t(1)(0) - t(0)(0)) * (t(2)(1) - t(0)(1)) - (t(2)(0) - t(0)(0)) * (t(1)(1) - t(0)(1)) > 0, {0, 2, 1, 0}, {0, 1, 2, 0})
+        Dim ring As IPointCollection = New Ring
+        For Each k In order
+            ring.AddPoint(PointZ(t(k)(0), t(k)(1), t(k)(2)))
+        Next
+        Dim polygon As IGeometryCollection = New Polygon
+        CType(polygon, IZAware).ZAware = True
+        polygon.AddGeometry(ring)
+        Return polygon
+    End Function
+
+    ''' <summary>
     ''' For each cell of g the index (in features) of the first feature covering the cell: a polygon
     ''' holding its centre, a point inside it, a line passing within half a cell of its centre; -1
     ''' for none.
