@@ -434,7 +434,7 @@ Partial Public Class ETS_Core
     End Sub
 
     ''' <summary>A point with Z.</summary>
-    Private Shared Function PointZ(ByVal x As Double, ByVal y As Double, ByVal z As Double) As IPoint
+    Friend Shared Function PointZ(ByVal x As Double, ByVal y As Double, ByVal z As Double) As IPoint
         Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
         p.PutCoords(x, y)
         p.Z = z

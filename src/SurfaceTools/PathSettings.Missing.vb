@@ -478,11 +478,7 @@ Partial Module PathSettings
 
     ''' <summary>A node as a point with Z.</summary>
     Private Function ET_NodePoint(ByVal pNode As ITinNode) As IPoint
-        Dim pPoint As IPoint = New ESRI.ArcGIS.Geometry.Point
-        CType(pPoint, IZAware).ZAware = True
-        pPoint.PutCoords(pNode.X, pNode.Y)
-        pPoint.Z = pNode.Z
-        Return pPoint
+        Return ETS40_92.ETS_Core.PointZ(pNode.X, pNode.Y, pNode.Z)
     End Function
 
     ''' <summary>A triangle as a polygon: one closed clockwise ring of its corners, with Z when bZ.</summary>

@@ -575,11 +575,7 @@ Partial Module PathSettings
 
     ''' <summary>A Z-aware point at the x, y of a node with the height given.</summary>
     Private Function ET_PZPointZ(ByVal xy As Double(), ByVal z As Double) As IPoint
-        Dim pPoint As IPoint = New ESRI.ArcGIS.Geometry.Point
-        pPoint.PutCoords(xy(0), xy(1))
-        pPoint.Z = z
-        CType(pPoint, IZAware).ZAware = True
-        Return pPoint
+        Return ETS40_92.ETS_Core.PointZ(xy(0), xy(1), z)
     End Function
 
     ''' <summary>The vertices of a shape: a point itself, else the points of its point collection.</summary>

@@ -12,22 +12,48 @@ Imports ShpType = NetTopologySuite.IO.Esri.ShapeType
 Imports NetTopologySuite.IO.Esri
 Imports NetTopologySuite.IO.Esri.Dbf
 
-Namespace ESRI.ArcGIS.DataSourcesFile
-    ''' <summary>Opens a folder of shapefiles as a feature workspace.</summary>
-    <ProgId("esriDataSourcesFile.ShapefileWorkspaceFactory")>
-    Public Class ShapefileWorkspaceFactory
-        Implements Geodatabase.IWorkspaceFactory2
-        Public Function OpenFromFile(fileName As String, hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.OpenFromFile
+Namespace ESRI.ArcGIS.Geodatabase
+    ''' <summary>A factory that opens an existing folder as a workspace of its kind.</summary>
+    Public MustInherit Class FolderWorkspaceFactory
+        Implements IWorkspaceFactory2
+        Protected MustOverride Function OpenFolder(folder As String) As IWorkspace
+        Public Function OpenFromFile(fileName As String, hWnd As Integer) As IWorkspace Implements IWorkspaceFactory.OpenFromFile
             If Not Directory.Exists(fileName) Then Throw New DirectoryNotFoundException("Workspace not found: " & fileName)
-            Return New Geodatabase.FeatureWorkspace(fileName)
+            Return OpenFolder(fileName)
         End Function
-        Public Property Open(ParamArray args() As Object) As Object Implements Geodatabase.IWorkspaceFactory.Open
+        Public Property Open(ParamArray args() As Object) As Object Implements IWorkspaceFactory.Open
             Get
                 Return Nothing
             End Get
             Set(value As Object)
             End Set
         End Property
+    End Class
+    ''' <summary>A workspace that is a folder.</summary>
+    Public MustInherit Class FolderWorkspace
+        Implements IWorkspace
+        Protected Sub New(folder As String)
+            PathName = folder
+        End Sub
+        Public ReadOnly Property PathName As String Implements IWorkspace.PathName
+        Public Property DatasetNames(ParamArray args() As Object) As Object Implements IWorkspace.DatasetNames
+            Get
+                Return Nothing
+            End Get
+            Set(value As Object)
+            End Set
+        End Property
+    End Class
+End Namespace
+
+Namespace ESRI.ArcGIS.DataSourcesFile
+    ''' <summary>Opens a folder of shapefiles as a feature workspace.</summary>
+    <ProgId("esriDataSourcesFile.ShapefileWorkspaceFactory")>
+    Public Class ShapefileWorkspaceFactory
+        Inherits Geodatabase.FolderWorkspaceFactory
+        Protected Overrides Function OpenFolder(folder As String) As Geodatabase.IWorkspace
+            Return New Geodatabase.FeatureWorkspace(folder)
+        End Function
     End Class
     Public Class ShapefileWorkspaceFactoryClass
         Inherits ShapefileWorkspaceFactory
@@ -50,18 +76,11 @@ End Namespace
 Namespace ESRI.ArcGIS.Geodatabase
     ''' <summary>A folder of shapefiles: a feature class's name is its file name, with or without ".shp".</summary>
     Public Class FeatureWorkspace
-        Implements IWorkspace, IFeatureWorkspace, IWorkspace2
+        Inherits FolderWorkspace
+        Implements IFeatureWorkspace, IWorkspace2
         Public Sub New(folder As String)
-            PathName = folder
+            MyBase.New(folder)
         End Sub
-        Public ReadOnly Property PathName As String Implements IWorkspace.PathName
-        Public Property DatasetNames(ParamArray args() As Object) As Object Implements IWorkspace.DatasetNames
-            Get
-                Return Nothing
-            End Get
-            Set(value As Object)
-            End Set
-        End Property
         Private Function ShpOf(name As String) As String
             Return Path.Combine(PathName, If(name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase), name, name & ".shp"))
         End Function

@@ -11,18 +11,10 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
     ''' <summary>Opens a folder as a raster workspace.</summary>
     <ProgId("esriDataSourcesFile.RasterWorkspaceFactory")>
     Public Class RasterWorkspaceFactory
-        Implements IWorkspaceFactory2
-        Public Function OpenFromFile(fileName As String, hWnd As Integer) As IWorkspace Implements IWorkspaceFactory.OpenFromFile
-            If Not Directory.Exists(fileName) Then Throw New DirectoryNotFoundException("Raster workspace not found: " & fileName)
-            Return New RasterWorkspace(fileName)
+        Inherits FolderWorkspaceFactory
+        Protected Overrides Function OpenFolder(folder As String) As IWorkspace
+            Return New RasterWorkspace(folder)
         End Function
-        Public Property Open(ParamArray args() As Object) As Object Implements IWorkspaceFactory.Open
-            Get
-                Return Nothing
-            End Get
-            Set(value As Object)
-            End Set
-        End Property
     End Class
     Public Class RasterWorkspaceFactoryClass
         Inherits RasterWorkspaceFactory
@@ -30,18 +22,11 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
 
     ''' <summary>A folder of raster files: a dataset's name is its file name in the folder.</summary>
     Public Class RasterWorkspace
-        Implements IWorkspace, IRasterWorkspace2
+        Inherits FolderWorkspace
+        Implements IRasterWorkspace2
         Public Sub New(folder As String)
-            PathName = folder
+            MyBase.New(folder)
         End Sub
-        Public ReadOnly Property PathName As String Implements IWorkspace.PathName
-        Public Property DatasetNames(ParamArray args() As Object) As Object Implements IWorkspace.DatasetNames
-            Get
-                Return Nothing
-            End Get
-            Set(value As Object)
-            End Set
-        End Property
         Public Function OpenRasterDataset(name As String) As IRasterDataset Implements IRasterWorkspace.OpenRasterDataset
             Return RasterDataset.Open(Path.Combine(PathName, name))
         End Function

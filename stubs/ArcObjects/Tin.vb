@@ -423,33 +423,18 @@ Namespace ESRI.ArcGIS.DataSourcesFile
     ''' <summary>Opens a folder of TINs.</summary>
     <Runtime.InteropServices.ProgId("esriDataSourcesFile.TinWorkspaceFactory")>
     Public Class TinWorkspaceFactory
-        Implements Geodatabase.IWorkspaceFactory2
-        Public Function OpenFromFile(fileName As String, hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.OpenFromFile
-            If Not Directory.Exists(fileName) Then Throw New DirectoryNotFoundException("Workspace not found: " & fileName)
-            Return New TinWorkspace(fileName)
+        Inherits Geodatabase.FolderWorkspaceFactory
+        Protected Overrides Function OpenFolder(folder As String) As Geodatabase.IWorkspace
+            Return New TinWorkspace(folder)
         End Function
-        Public Property Open(ParamArray args() As Object) As Object Implements Geodatabase.IWorkspaceFactory.Open
-            Get
-                Return Nothing
-            End Get
-            Set(value As Object)
-            End Set
-        End Property
     End Class
     ''' <summary>A folder whose sub-folders holding tin.txt are TINs.</summary>
     Public Class TinWorkspace
-        Implements Geodatabase.IWorkspace, Geodatabase.ITinWorkspace
+        Inherits Geodatabase.FolderWorkspace
+        Implements Geodatabase.ITinWorkspace
         Public Sub New(folder As String)
-            PathName = folder
+            MyBase.New(folder)
         End Sub
-        Public ReadOnly Property PathName As String Implements Geodatabase.IWorkspace.PathName
-        Public Property DatasetNames(ParamArray args() As Object) As Object Implements Geodatabase.IWorkspace.DatasetNames
-            Get
-                Return Nothing
-            End Get
-            Set(value As Object)
-            End Set
-        End Property
         Public Function IsTin(name As String) As Boolean Implements Geodatabase.ITinWorkspace.IsTin
             Return File.Exists(Path.Combine(PathName, name, "tin.txt"))
         End Function
