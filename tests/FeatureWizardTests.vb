@@ -43,23 +43,8 @@ Public Class FeatureWizardTests
         t.SaveAs(IO.Path.Combine(m_dir, name), False)
     End Sub
 
-    ''' <summary>Runs an action, closing each message box it shows; returns their captions.</summary>
     Private Shared Function Boxes(run As Action) As String()
-        Dim captions As New List(Of String)
-        Dim closer As New Timer() With {.Interval = 50}
-        AddHandler closer.Tick, Sub()
-                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                        captions.Add(box.Text)
-                                        box.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Try
-            run()
-        Finally
-            closer.Stop()
-        End Try
-        Return captions.ToArray()
+        Return Dialogs.Boxes(run).ToArray()
     End Function
 
     ''' <summary>Runs an action behind the licence gate.</summary>

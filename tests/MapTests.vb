@@ -61,21 +61,7 @@ Public Class MapTests
 
     ''' <summary>Runs an action, closing the message boxes it shows; returns how many there were.</summary>
     Private Shared Function Messages(run As Action) As Integer
-        Dim seen As Integer = 0
-        Dim closer As New Timer() With {.Interval = 50}
-        AddHandler closer.Tick, Sub()
-                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                        seen += 1
-                                        box.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Try
-            run()
-        Finally
-            closer.Stop()
-        End Try
-        Return seen
+        Return Boxes(run).Count
     End Function
 
     ''' <summary>What a started program wrote to a file, once it is there (up to 10 s).</summary>

@@ -69,25 +69,9 @@ Public Class ProfileTests
         tool.OnMouseDown(1, 0, p0.X, p0.Y)
     End Sub
 
-    ''' <summary>
-    ''' Runs an action while closing every message box it shows; returns how many there were.
-    ''' </summary>
+    ''' <summary>Runs an action while closing every message box it shows; returns how many there were.</summary>
     Private Shared Function Quietly(run As Action) As Integer
-        Dim seen As Integer = 0
-        Dim closer As New Timer() With {.Interval = 50}
-        AddHandler closer.Tick, Sub()
-                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                        seen += 1
-                                        box.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Try
-            run()
-        Finally
-            closer.Stop()
-        End Try
-        Return seen
+        Return Boxes(run).Count
     End Function
 
     ''' <summary>Closes the profile window (its clean-up question answered by closing it).</summary>

@@ -38,6 +38,25 @@ Friend Module Dialogs
         Assert.True(seen, GetType(T).Name & " was not shown")
     End Sub
 
+    ''' <summary>Runs an action, closing each message box it shows; returns their captions.</summary>
+    Public Function Boxes(run As Action) As List(Of String)
+        Dim captions As New List(Of String)
+        Dim closer As New Timer() With {.Interval = 50}
+        AddHandler closer.Tick, Sub()
+                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                        captions.Add(box.Text)
+                                        box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            run()
+        Finally
+            closer.Stop()
+        End Try
+        Return captions
+    End Function
+
     Public Function Click(Of TCommand)(main As ArcMap.MainForm) As Action
         Return Sub() main.Run(main.CommandOf(GetType(TCommand)))
     End Function

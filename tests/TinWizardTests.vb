@@ -19,25 +19,6 @@ Imports SurfaceTools
 Public Class TinWizardTests
     Private ReadOnly m_dir As String = NewFolder()
 
-    ''' <summary>Runs an action, closing each message box it shows; returns their captions.</summary>
-    Private Shared Function Boxes(run As Action) As List(Of String)
-        Dim captions As New List(Of String)
-        Dim closer As New Timer() With {.Interval = 50}
-        AddHandler closer.Tick, Sub()
-                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                        captions.Add(box.Text)
-                                        box.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Try
-            run()
-        Finally
-            closer.Stop()
-        End Try
-        Return captions
-    End Function
-
     ''' <summary>The start with a map holding the data given (TIN folders, shapefiles) from the test's folder; a file that fails is reported on stdout.</summary>
     Private Function MapWith(ParamArray names() As String) As ArcMap.MainForm
         Dim main As New ArcMap.MainForm()

@@ -20,25 +20,6 @@ Public Class WizardTests
     ''' <summary>The format the name check gives a name without extension.</summary>
     Private ReadOnly Format As String = StringTable.vj(90047)
 
-    ''' <summary>Runs an action, closing each message box it shows; returns their captions.</summary>
-    Private Shared Function Boxes(run As Action) As List(Of String)
-        Dim captions As New List(Of String)
-        Dim closer As New Timer() With {.Interval = 50}
-        AddHandler closer.Tick, Sub()
-                                    For Each box As Form In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                        captions.Add(box.Text)
-                                        box.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Try
-            run()
-        Finally
-            closer.Stop()
-        End Try
-        Return captions
-    End Function
-
     ''' <summary>The start with a map holding the grids written into the test's folder.</summary>
     Private Function MapWith(ParamArray grids() As KeyValuePair(Of String, Func(Of Integer, Integer, Double))) As ArcMap.MainForm
         Dim main As New ArcMap.MainForm()
