@@ -35,12 +35,7 @@ Public Class FeatureWizardTests
 
     ''' <summary>A TIN folder of the square 20 across with its corners at 0 and its centre (10, 10) at 10.</summary>
     Private Sub Pyramid(name As String)
-        Dim t As New Tin()
-        For Each p In {Pt(0, 0, 0), Pt(20, 0, 0), Pt(20, 20, 0), Pt(0, 20, 0), Pt(10, 10, 10)}
-            CType(p, IZAware).ZAware = True
-            t.AddShape(p, esriTinSurfaceType.esriTinMassPoint, 0)
-        Next
-        t.SaveAs(IO.Path.Combine(m_dir, name), False)
+        EsriTin(m_dir, name, 0, 0, 0, 20, 0, 0, 20, 20, 0, 0, 20, 0, 10, 10, 10)
     End Sub
 
     Private Shared Function Boxes(run As Action) As String()

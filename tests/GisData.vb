@@ -57,6 +57,30 @@ Friend Module GisData
         Return p
     End Function
 
+    ''' <summary>An Esri TIN of the points given as x, y, z triples, saved as the folder dir\name.</summary>
+    Public Function EsriTin(dir As String, name As String, ParamArray xyz() As Double) As ITin
+        Dim tin As New Tin()
+        tin.InitNew(Nothing)
+        For k As Integer = 0 To xyz.Length - 3 Step 3
+            tin.AddShape(Pt(xyz(k), xyz(k + 1), xyz(k + 2)), esriTinSurfaceType.esriTinMassPoint, 0)
+        Next
+        tin.SaveAs(IO.Path.Combine(dir, name), False)
+        Return tin
+    End Function
+    ''' <summary>A polyline with Z through the points given as x, y, z triples.</summary>
+    Public Function LineZ(ParamArray xyz() As Double) As IGeometry
+        Dim l As New Polyline() With {.ZAware = True}
+        For i As Integer = 0 To xyz.Length - 3 Step 3
+            l.AddPoint(Pt(xyz(i), xyz(i + 1), xyz(i + 2)))
+        Next
+        Return l
+    End Function
+    ''' <summary>The vertices of a shape as x, y, z triples (z rounded to 9 places).</summary>
+    Public Function Xyz(shape As IGeometry) As Double()
+        Dim pc As IPointCollection = shape
+        Return Enumerable.Range(0, pc.PointCount).SelectMany(Function(i) {pc.Point(i).X, pc.Point(i).Y, Math.Round(pc.Point(i).Z, 9)}).ToArray()
+    End Function
+
     ''' <summary>
     ''' Writes dir\name.shp with the shapes given (all of one type; with Z when hasZ) and the fields
     ''' given as pairs of name and values (one per shape: Integer, Double or String), and opens it as

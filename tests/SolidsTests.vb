@@ -22,15 +22,6 @@ Public Class SolidsTests
         Next
         Return CType(pg, IGeometry)
     End Function
-    ''' <summary>A polyline with Z through the points given as x, y, z triples.</summary>
-    Private Shared Function LineZ(ParamArray c() As Double) As IGeometry
-        Dim pl As IPointCollection = New Polyline()
-        CType(pl, IZAware).ZAware = True
-        For k As Integer = 0 To c.Length - 3 Step 3
-            pl.AddPoint(Pt(c(k), c(k + 1), c(k + 2)))
-        Next
-        Return CType(pl, IGeometry)
-    End Function
     ''' <summary>The plane z = x / 4 over 0..40 x 0..40 as a PolygonZ TIN (split along its diagonal).</summary>
     Private Function Ramp(name As String) As IFeatureClass
         Return Shapes(m_dir, name, True, {Tri(0, 0, 0, 40, 40, 10, 40, 0, 10), Tri(0, 0, 0, 0, 40, 0, 40, 40, 10)})
@@ -39,16 +30,6 @@ Public Class SolidsTests
     Private Function Pyramid(name As String) As IFeatureClass
         Return Shapes(m_dir, name, True, {Tri(0, 0, 0, 20, 20, 10, 40, 0, 0), Tri(40, 0, 0, 20, 20, 10, 40, 40, 0),
                                           Tri(40, 40, 0, 20, 20, 10, 0, 40, 0), Tri(0, 40, 0, 20, 20, 10, 0, 0, 0)})
-    End Function
-    ''' <summary>An Esri TIN (a folder) of the points given as x, y, z triples.</summary>
-    Private Function EsriTin(name As String, ParamArray c() As Double) As ITin
-        Dim tin As New Tin()
-        tin.InitNew(Nothing)
-        For k As Integer = 0 To c.Length - 3 Step 3
-            tin.AddShape(Pt(c(k), c(k + 1), c(k + 2)), esriTinSurfaceType.esriTinMassPoint, 0)
-        Next
-        tin.SaveAs(IO.Path.Combine(m_dir, name), False)
-        Return tin
     End Function
     Private Function Out(name As String) As String
         Return IO.Path.Combine(m_dir, name)
@@ -170,7 +151,7 @@ Public Class SolidsTests
 
     <Fact>
     Public Sub PolygonToMultipatchEsriTinUsesTheTinTriangles()
-        Dim tin = EsriTin("tin", 0, 0, 0, 40, 0, 10, 40, 40, 10, 0, 40, 0)
+        Dim tin = EsriTin(m_dir, "tin", 0, 0, 0, 40, 0, 10, 40, 40, 10, 0, 40, 0)
         Dim msg As String = ""
         ' The wizard's Esri TIN branch.
         Dim fc = Core.PolygonToMultipatchEsriTin(Shapes(m_dir, "sq", False, {CType(Square(10, 10, 30, 30), IGeometry)}, "ID", {1}), tin, Out("mpe.shp"), msg)
@@ -194,7 +175,7 @@ Public Class SolidsTests
 
     <Fact>
     Public Sub Polygon3DCharsEsriTinMeasuresThePyramid()
-        Dim tin = EsriTin("pyr", 0, 0, 0, 40, 0, 0, 40, 40, 0, 0, 40, 0, 20, 20, 10)
+        Dim tin = EsriTin(m_dir, "pyr", 0, 0, 0, 40, 0, 0, 40, 40, 0, 0, 40, 0, 20, 20, 10)
         Dim msg As String = ""
         Dim row = Rows(Core.Polygon3DCharsEsriTin(Shapes(m_dir, "base", False, {CType(Square(0, 0, 40, 40), IGeometry)}, "ID", {1}), tin, Out("c.shp"), msg), msg)(0)
         Assert.Equal({1600, 80 * Math.Sqrt(500), 0, 10, 10 / 3}, {32400, 32417, 33905, 33928, 32525}.Select(Function(id) Num(row, id)).ToArray(), New RoundedComparer())
@@ -203,7 +184,7 @@ Public Class SolidsTests
     <Fact>
     Public Sub VisibilityEsriTinLosesTheFarTargetToTheEarthsCurve()
         ' Flat ground 20 km long: the curve (less 0.13 refraction) drops the far end about 27 m.
-        Dim tin = EsriTin("flat", 0, 0, 0, 20000, 0, 0, 20000, 100, 0, 0, 100, 0)
+        Dim tin = EsriTin(m_dir, "flat", 0, 0, 0, 20000, 0, 0, 20000, 100, 0, 0, 100, 0)
         Dim obs = Shapes(m_dir, "o", False, {CType(Pt(1, 50), IGeometry)}, "H", {2.0})
         Dim tgt = Shapes(m_dir, "t", False, {CType(Pt(19999, 50), IGeometry)}, "H", {2.0})
         Dim msg As String = ""

@@ -21,13 +21,7 @@ Public Class TinAnalysisTests
 
     ''' <summary>The pyramid as an Esri TIN of its five points, saved in m_dir\name.</summary>
     Private Function EsriPyramid(name As String) As ITin
-        Dim tin As New Tin()
-        tin.InitNew(Nothing)
-        For Each p In Corners.Concat({Apex})
-            tin.AddShape(Pt(p(0), p(1), p(2)), esriTinSurfaceType.esriTinMassPoint, 0)
-        Next
-        tin.SaveAs(IO.Path.Combine(m_dir, name), False)
-        Return tin
+        Return EsriTin(m_dir, name, Corners.Concat({Apex}).SelectMany(Function(p) p).ToArray())
     End Function
     ''' <summary>A polygon with Z through the corners given.</summary>
     Private Shared Function PolygonZ(ParamArray corners()() As Double) As IGeometry
@@ -40,19 +34,6 @@ Public Class TinAnalysisTests
     ''' <summary>The pyramid as a PolygonZ TIN: m_dir\name.shp, one face per feature.</summary>
     Private Function ZPyramid(name As String) As IFeatureClass
         Return Shapes(m_dir, name, True, Enumerable.Range(0, 4).Select(Function(k) PolygonZ(Corners(k), Corners((k + 1) Mod 4), Apex)).ToArray())
-    End Function
-    ''' <summary>A polyline with Z through the points given as x, y, z triples.</summary>
-    Private Shared Function LineZ(ParamArray xyz() As Double) As IGeometry
-        Dim l As New Polyline() With {.ZAware = True}
-        For i As Integer = 0 To xyz.Length - 3 Step 3
-            l.AddPoint(Pt(xyz(i), xyz(i + 1), xyz(i + 2)))
-        Next
-        Return l
-    End Function
-    ''' <summary>The vertices of a shape as x, y, z triples.</summary>
-    Private Shared Function Xyz(shape As IGeometry) As Double()
-        Dim pc As IPointCollection = shape
-        Return Enumerable.Range(0, pc.PointCount).SelectMany(Function(i) {pc.Point(i).X, pc.Point(i).Y, Math.Round(pc.Point(i).Z, 9)}).ToArray()
     End Function
     ''' <summary>A number field of each output row.</summary>
     Private Shared Function Values(rows As List(Of IFeature), field As String) As Double()

@@ -36,19 +36,11 @@ Public Class TinWizardTests
     ''' points in m_dir\name: four faces of slope 0.5, a volume of 16000 / 3 above its base.
     ''' </summary>
     Private Sub EsriPyramid(name As String)
-        EsriTin(name, 0, 0, 0, 40, 0, 0, 40, 40, 0, 0, 40, 0, 20, 20, 10)
+        EsriTin(m_dir, name, 0, 0, 0, 40, 0, 0, 40, 40, 0, 0, 40, 0, 20, 20, 10)
     End Sub
     ''' <summary>The plane z = x / 4 over 0..40 x 0..40 as an Esri TIN in m_dir\name.</summary>
     Private Sub EsriRamp(name As String)
-        EsriTin(name, 0, 0, 0, 40, 0, 10, 40, 40, 10, 0, 40, 0, 20, 20, 5)
-    End Sub
-    Private Sub EsriTin(name As String, ParamArray c() As Double)
-        Dim tin As New Tin()
-        tin.InitNew(Nothing)
-        For k As Integer = 0 To c.Length - 3 Step 3
-            tin.AddShape(Pt(c(k), c(k + 1), c(k + 2)), esriTinSurfaceType.esriTinMassPoint, 0)
-        Next
-        tin.SaveAs(Out(name), False)
+        EsriTin(m_dir, name, 0, 0, 0, 40, 0, 10, 40, 40, 10, 0, 40, 0, 20, 20, 5)
     End Sub
     ''' <summary>
     ''' The same pyramid as a PolygonZ TIN, m_dir\name.shp, one face per feature, with the fields that
@@ -65,19 +57,6 @@ Public Class TinWizardTests
             faces.Add(p)
         Next
         Return Shapes(m_dir, name, True, faces.ToArray(), "ELEV", {0.0, 0.0, 0.0, 0.0}, "FORMLINE", {0, 0, 0, 0})
-    End Function
-    ''' <summary>A polyline with Z through the points given as x, y, z triples.</summary>
-    Private Shared Function LineZ(ParamArray xyz() As Double) As IGeometry
-        Dim l As New Polyline() With {.ZAware = True}
-        For i As Integer = 0 To xyz.Length - 3 Step 3
-            l.AddPoint(Pt(xyz(i), xyz(i + 1), xyz(i + 2)))
-        Next
-        Return l
-    End Function
-    ''' <summary>The vertices of a shape as x, y, z triples (z rounded).</summary>
-    Private Shared Function Xyz(shape As IGeometry) As Double()
-        Dim pc As IPointCollection = shape
-        Return Enumerable.Range(0, pc.PointCount).SelectMany(Function(i) {pc.Point(i).X, pc.Point(i).Y, Math.Round(pc.Point(i).Z, 9)}).ToArray()
     End Function
     ''' <summary>A number field of each row.</summary>
     Private Shared Function Values(rows As List(Of IFeature), field As String) As Double()
