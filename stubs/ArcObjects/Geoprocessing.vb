@@ -718,61 +718,13 @@ Namespace ESRI.ArcGIS.Geoprocessing
             Dim de As New DEFeatureClass()
             de.CatalogPath = shp
             Try
-                Dim hasZ, hasM As Boolean
-                de.ShapeType = ShapeTypeOf(shp, hasZ, hasM)
-                Dim fields As New Fields()
-                fields.AddField(New Field("FID", esriFieldType.esriFieldTypeOID))
-                Dim shape As New Field("Shape", esriFieldType.esriFieldTypeGeometry)
-                Dim gd As New GeometryDef()
-                gd.HasZ = hasZ : gd.HasM = hasM
-                shape.GeometryDef = gd
-                fields.AddField(shape)
-                For Each f As Field In DbfFields(Path.ChangeExtension(shp, ".dbf"))
-                    fields.AddField(f)
-                Next
-                de.Fields = fields
+                Dim fc As FeatureClass = FeatureClass.Open(shp)
+                de.ShapeType = fc.ShapeType
+                de.Fields = CType(CType(fc.Fields, IClone).Clone(), IFields)
                 If fl IsNot Nothing Then de.Extent = fl.Extent
             Catch ex As IOException
             End Try
             Return de
-        End Function
-        Private Shared Function ShapeTypeOf(shp As String, ByRef hasZ As Boolean, ByRef hasM As Boolean) As esriGeometryType
-            Dim code As Integer
-            Using r As New BinaryReader(File.OpenRead(shp))
-                r.BaseStream.Position = 32
-                code = r.ReadInt32()
-            End Using
-            hasZ = (code >= 11 AndAlso code <= 18) OrElse code = 31
-            hasM = code >= 21 AndAlso code <= 28
-            Select Case code Mod 10
-                Case 1 : Return If(code = 31, esriGeometryType.esriGeometryMultiPatch, esriGeometryType.esriGeometryPoint)
-                Case 3 : Return esriGeometryType.esriGeometryPolyline
-                Case 5 : Return esriGeometryType.esriGeometryPolygon
-                Case 8 : Return esriGeometryType.esriGeometryMultipoint
-                Case Else : Return esriGeometryType.esriGeometryNull
-            End Select
-        End Function
-        ''' <summary>The fields of a dBASE file, read from its header.</summary>
-        Private Shared Function DbfFields(dbf As String) As List(Of Field)
-            Dim result As New List(Of Field)
-            If Not File.Exists(dbf) Then Return result
-            Using r As New BinaryReader(File.OpenRead(dbf))
-                r.BaseStream.Position = 32
-                Do
-                    Dim d As Byte() = r.ReadBytes(32)
-                    If d.Length < 32 OrElse d(0) = &HD Then Exit Do
-                    Dim name As String = System.Text.Encoding.ASCII.GetString(d, 0, 11).TrimEnd(ChrW(0), " "c)
-                    Dim t As esriFieldType
-                    Select Case Chr(d(11))
-                        Case "N"c : t = If(d(17) > 0, esriFieldType.esriFieldTypeDouble, If(d(16) <= 4, esriFieldType.esriFieldTypeSmallInteger, esriFieldType.esriFieldTypeInteger))
-                        Case "F"c : t = esriFieldType.esriFieldTypeDouble
-                        Case "D"c : t = esriFieldType.esriFieldTypeDate
-                        Case Else : t = esriFieldType.esriFieldTypeString
-                    End Select
-                    result.Add(New Field(name, t))
-                Loop
-            End Using
-            Return result
         End Function
 
         ''' <summary>Deletes the dataset's files: a shapefile's sibling files, a folder, or a file.</summary>
