@@ -320,6 +320,7 @@ Public Class TinWizardTests
         Shapes(m_dir, "spots", False, {CType(Pt(0, 0), IGeometry), Pt(40, 0), Pt(40, 40), Pt(0, 40), Pt(20, 20)}, "NAME", {"a", "b", "c", "d", "e"}, "HEIGHT", {0.0, 0.0, 0.0, 0.0, 10.0})
         ' Every layer is in a projected (or no) coordinate system: the wizard opens with no warning.
         Using main = MapWith("spots.shp"), wizard = Opened(Function() New frmBuildTINWizard_Old())
+            Assert.False(wizard.WizardControl.cmdFinish.Enabled)
             Assert.Equal({"spots"}, Items(wizard.cmbLay))
             Pick(wizard.cmbLay, "spots")
             ' The numeric fields are the heights offered.
@@ -360,6 +361,8 @@ Public Class TinWizardTests
             Pick(wizard.cmbLay, "obs")
             Pick(wizard.cmbLay1, "tgt")
             Pick(wizard.cmbTINLay, "pyr")
+            ' The same list function's line filter takes none of the point layers.
+            Assert.Equal(0, LayerFunctions.ET_GetProjectedFL("ET_Lines", False).Count)
             ' Finish is on from the start on the first page: behind the gate it runs to the core,
             ' which has no output to write; the box says why and nothing joins the map.
             Assert.True(wizard.WizardControl.cmdFinish.Enabled)

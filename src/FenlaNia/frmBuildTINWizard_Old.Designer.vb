@@ -62,7 +62,7 @@ Partial Class frmBuildTINWizard_Old
         Me.MainPage.Controls.Add(Me.cmbLay)
         Me.MainPage.Controls.Add(Me.labS1)
         Me.MainPage.Controls.Add(Me.labS0)
-        Me.MainPage.FinishEnabled = True
+        Me.MainPage.FinishEnabled = False
         Me.MainPage.HelpText = "Select an input layer containing a Z value." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
         Me.MainPage.Location = New System.Drawing.Point(0, 50)
         Me.MainPage.Name = "WizardPage1"

@@ -60,7 +60,7 @@ Partial Class frmMultiplyOffsetZs
 		Me.MainPage.Controls.Add(Me.cmbLay)
 		Me.MainPage.Controls.Add(Me.labS1)
 		Me.MainPage.Controls.Add(Me.labS0)
-		Me.MainPage.FinishEnabled = True
+		Me.MainPage.FinishEnabled = False
 		Me.MainPage.HelpText = "The combine lines function takes any intersection vertices on one line feature lay" & _
 			"er and applies them to all intersections of another line feature layer"
 		Me.MainPage.Location = New System.Drawing.Point(0, 50)

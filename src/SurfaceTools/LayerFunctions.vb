@@ -1085,7 +1085,7 @@ Partial Module LayerFunctions
                                     End If
                                 End If
                             Case ("ET_Lines")
-                                If CBool(pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryPoint Or (pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline) And (pFeatureLayer.FeatureClass.FeatureType <> esriFeatureType.esriFTAnnotation)) Then
+                                If CBool((pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline) And (pFeatureLayer.FeatureClass.FeatureType <> esriFeatureType.esriFTAnnotation) = True) Then
                                     If ETG_IsValidRasterCS(pFeatureLayer) = True Then
                                         pAllLayerColl.Add(pFeatureLayer.Name)
                                     Else
