@@ -223,6 +223,9 @@ Public Class RasterTests
         Dim b2 = CType(New GPUtilities().OpenDataset(New DERasterDatasetType().CreateValue(east)), IRasterDataset2).CreateFullRaster()
         g = Result(GridCalculator.ETG_CalcRastersA(m_dir, "calc3", Format, Dem("a6", 6, Function(c, r) c), b2, Nothing, Nothing, "A+B", True, False, True), "calc3", "no result")
         Assert.Equal({3.0, 4.0, 5.0}, {g.Values(0, 0), g.Values(0, 1), g.Values(0, 2)})
+        ' Integer output from A alone: whole numbers, and -32768 for no-data.
+        g = Result(GridCalculator.ETG_CalcRastersA(m_dir, "calc5", Format, b, Nothing, Nothing, Nothing, "A/3", True, True, True), "calc5", "no result")
+        Assert.Equal({-32768.0, -32768.0, 3.0}, {g.NoData, g.Values(0, 0), g.Values(1, 0)})
         ' Rasters in two different custom projections (no factory code) are not combined.
         IO.File.WriteAllText(IO.Path.Combine(m_dir, "pa.prj"), "PROJCS[""Local A"",UNIT[""Meter"",1.0]]")
         IO.File.WriteAllText(IO.Path.Combine(m_dir, "pb.prj"), "PROJCS[""Local B"",UNIT[""Meter"",1.0]]")

@@ -161,11 +161,10 @@ Module GridCalculator
 
             iPass = 2
 
-            ' The cell types of absent rasters stay at their zero default. Unless all four inputs
-            ' share one cell type, or A has the zero type, the no-data value is therefore A's,
-            ' taken as Single.
-            If nCellType <> nCellType2 Or nCellType <> nCellType3 Or nCellType <> nCellType3 _
-                    Or nCellType <> nCellType4 Then
+            ' Unless all given inputs share one cell type, the no-data value is A's, taken as
+            ' Single. Absent rasters keep their zero cell type and are not compared.
+            If (bA And nCellType <> nCellType2) Or (bB And nCellType <> nCellType3) _
+                    Or (bC And nCellType <> nCellType4) Then
                 dNDVal = CSng(dNoData)
             ElseIf bInt Then
                 dNDVal = -32768
@@ -174,7 +173,7 @@ Module GridCalculator
                 nCellType = rstPixelType.PT_SHORT
             Else
                 Select Case nCellType
-                    Case rstPixelType.PT_FLOAT
+                    Case rstPixelType.PT_FLOAT, rstPixelType.PT_DOUBLE
                         dNDVal = CSng(dNoData)
                     Case Else
                         dNDVal = CLng(dNoData)
@@ -677,11 +676,10 @@ Module GridCalculator
 
             iPass = 2
 
-            ' As in ETG_CalcRasters, the cell types of absent rasters stay at their zero default.
-            ' This first branch is therefore taken unless all four inputs are given with one cell
-            ' type, or A itself has the zero type.
-            If nCellType <> nCellType2 Or nCellType <> nCellType3 Or nCellType <> nCellType3 _
-                    Or nCellType <> nCellType4 Then
+            ' As in ETG_CalcRasters, this first branch is taken when the given inputs differ in
+            ' cell type; absent rasters keep their zero cell type and are not compared.
+            If (bA And nCellType <> nCellType2) Or (bB And nCellType <> nCellType3) _
+                    Or (bC And nCellType <> nCellType4) Then
                 dNDVal = CSng(dNoData)
             ElseIf bInt Then
                 dNDVal = -32768
