@@ -311,6 +311,15 @@ Public Class ProfileTests
                 Dim onLabel = At(c, labels(0).Station, labels(0).Height)
                 Mouse(c, "MouseDown", onLabel) : Mouse(c, "MouseUp", onLabel)
                 Assert.Empty(labels)
+                ' No call-out just before a gap in the surface, where no height can be had.
+                Dem(m_dir, "gap.asc", 21, Function(col, r) If(col = 12, Double.NaN, 100.0))
+                main.AddData(IO.Path.Combine(m_dir, "gap.asc"))
+                CloseProfile()
+                AppGlobals.Session.cbSURFACEPROFILELAYER.Text = "gap.asc"
+                SurfaceLayerTools.ET_ShowLineProfile(Line(17, 105, 195, 105), StringTable.GetString(47629))
+                c = AppGlobals.ProfileForm.cControl
+                c.AddLabelPointsAt(102) : c.AddLabelPointsAt(105)
+                Assert.False(c.ColLabelPoints.Contains("gap.asc"))
             Finally
                 CloseProfile()
             End Try

@@ -1347,7 +1347,7 @@ Namespace FenlaNia.ZalsaZo
                                 ElseIf pXvalue = pt.Station Then
                                     p2 = pt
                                     If p2.Height = AppGlobals.NoValueDouble Or p1.Height = AppGlobals.NoValueDouble Then
-                                        Continue For
+                                        Exit For
                                     End If
                                     slope = (p2.Height - p1.Height) / (p2.Station - p1.Station)
                                     auxHeight = pt.Height
@@ -1361,8 +1361,9 @@ Namespace FenlaNia.ZalsaZo
                                         auxHeight = slope * (pXvalue - p1.Station) + p1.Height
                                         percentage = slope * 100
                                         insertLabelPoint = True
-                                        Exit For
                                     End If
+                                    ' A gap on either side leaves the station unlabelled.
+                                    Exit For
                                 End If
 
                             Next
